@@ -1,0 +1,55 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Private WithEvents cmd_add_vias_to_route_border As System.Windows.Forms.Button
+    Public WithEvents txt_add_plane_obstruct_to_trace As System.Windows.Forms.TextBox
+    Private WithEvents cbo_add_plane_obstruct_to_trace_units As System.Windows.Forms.ComboBox
+    Private WithEvents cmd_add_plane_obstruct_to_trace As System.Windows.Forms.Button
+    Private WithEvents cmd_add_sm_clearance_to_trace As System.Windows.Forms.Button
+    Private WithEvents rb_drc_on As System.Windows.Forms.RadioButton
+    Private WithEvents rb_drc_off As System.Windows.Forms.RadioButton
+    Public WithEvents txt_via_pad_diameter As System.Windows.Forms.TextBox
+    Private WithEvents cmd_add_vias As System.Windows.Forms.Button
+    Private WithEvents grp_spacing_calculator As System.Windows.Forms.GroupBox
+    Public WithEvents txt_trace_plane_gap As System.Windows.Forms.TextBox
+    Private WithEvents cbo_trace_plane_gap_units As System.Windows.Forms.ComboBox
+    Public WithEvents txt_trace_width As System.Windows.Forms.TextBox
+    Private WithEvents cbo_trace_width_units As System.Windows.Forms.ComboBox
+    Public WithEvents txt_via_diameter As System.Windows.Forms.TextBox
+    Private WithEvents cbo_select_via As System.Windows.Forms.ComboBox
+    Public WithEvents txt_freqency As System.Windows.Forms.TextBox
+    Public WithEvents txt_er As System.Windows.Forms.TextBox
+    Private WithEvents cbo_ground_plane_net As System.Windows.Forms.ComboBox
+    Private WithEvents cbo_target_net As System.Windows.Forms.ComboBox
+    Public WithEvents txt_x As System.Windows.Forms.TextBox
+    Public WithEvents txt_y As System.Windows.Forms.TextBox
+    Private WithEvents cmd_help As System.Windows.Forms.Button
+    Private WithEvents chk_always_on_top As System.Windows.Forms.CheckBox
+    Private WithEvents cmd_go As System.Windows.Forms.Button
+    Private WithEvents cmd_exit As System.Windows.Forms.Button
+    Public WithEvents dlg_folder As System.Windows.Forms.FolderBrowserDialog
+    Public WithEvents dlg_save As System.Windows.Forms.SaveFileDialog
+    Public WithEvents dlg_open As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents grp_fill_shape As System.Windows.Forms.GroupBox
+    Private WithEvents cmd_add_vias_to_shape As System.Windows.Forms.Button
+    Private WithEvents chk_stagger_interior_vias As System.Windows.Forms.CheckBox
+    Private WithEvents chk_fill_shape_interior As System.Windows.Forms.CheckBox
+    Private WithEvents chk_via_loop As System.Windows.Forms.CheckBox
+    Private WithEvents lbl_x_X_y As System.Windows.Forms.Label
+    Private WithEvents lbl_via_spacing As System.Windows.Forms.Label
+    Private WithEvents txt_spacing_y As System.Windows.Forms.TextBox
+    Private WithEvents txt_spacing_x As System.Windows.Forms.TextBox
+    Private WithEvents rb_inside_loop As System.Windows.Forms.RadioButton
+    Private WithEvents rb_outside_loop As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Public WithEvents lbl_plane_obstruct_spacing_and_units As System.Windows.Forms.Label
+    Friend WithEvents chk_diff_pair_nets As System.Windows.Forms.CheckBox
+    Public WithEvents lbl_diff_pair_nets As System.Windows.Forms.Label
+    Private WithEvents cbo_second_target_net As System.Windows.Forms.ComboBox
+    Public WithEvents lbl_velocity As System.Windows.Forms.Label
+    Public WithEvents lbl_velocity_label As System.Windows.Forms.Label
+    Friend WithEvents pb_status As System.Windows.Forms.ProgressBar
+    Private WithEvents cmd_add_trace_to_via As System.Windows.Forms.Button
+    Private WithEvents cmd_delete_vias_with_property As System.Windows.Forms.Button
+    Private WithEvents cmd_add_new_property As System.Windows.Forms.Button
+End Class
