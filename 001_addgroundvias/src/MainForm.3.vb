@@ -2,12 +2,6 @@ Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
 
-    Private Property cbo_add_plane_obstruct_to_trace_units As System.Windows.Forms.ComboBox
-
-    Private Property cbo_trace_plane_gap_units As System.Windows.Forms.ComboBox
-
-    Private Property cbo_trace_width_units As System.Windows.Forms.ComboBox
-
     ''' <summary>
     ''' Each value is read from its text box and converted from the unit picked in its combo into
     ''' the design unit held in unit_name. The text is turned into a number implicitly, so empty or

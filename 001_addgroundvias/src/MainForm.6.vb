@@ -35,7 +35,7 @@ Partial Public Class MainForm
 
         lbl_status.Text = "Adding stitching vias to differential traces . . ."
         ' DoEvents lets the label repaint before the long placement loop starts.
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Dim via As MGCPCB.Via
         ' These locals hide the form fields of the same names, so this sub leaves selected_name
@@ -264,14 +264,14 @@ Partial Public Class MainForm
         Next
         ' ***************************
         lbl_status.Text = "Done adding stitching vias to differential traces."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         ' ****************
     End Sub
 
     Public Sub add_vias_to_route_border()
         lbl_status.Text = "Adding stitching vias to route border . . ."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         selected_name = cbo_select_via.Text
         span = spans(cbo_via_span.Text)
         span_start = span.start_layer
@@ -340,7 +340,7 @@ Partial Public Class MainForm
 
         ' ***************************
         lbl_status.Text = "Done adding vias to route border."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         ' ****************
     End Sub
 

@@ -574,6 +574,20 @@ Module public_items
 
 
     End Sub
+    ''' <summary>
+    ''' Makes the user layer when the design lacks it, or clears its graphics and texts when it has
+    ''' it, and turns its display on.
+    ''' </summary>
+    Sub CreateUserLayer(ByVal UserLayerName As String)
+        Dim ulayer As MGCPCB.UserLayer
+        ulayer = doc.FindUserLayer(UserLayerName)
+        If ulayer Is Nothing Then
+            ulayer = doc.SetupParameter.PutUserLayer(UserLayerName)
+        Else
+            clear_user_layer(UserLayerName, doc)
+        End If
+        doc.ActiveView.DisplayControl.UserLayer(UserLayerName) = True
+    End Sub
     Function verify_numeric_input(ByVal c As Control) As Object
 
         ' A lone "." is accepted so that typing a decimal number starting with the point is not

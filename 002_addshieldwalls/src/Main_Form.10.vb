@@ -68,7 +68,7 @@ Partial Public Class Main_Form
         Me.lbl_status.Text = "Combining conductive shapes on the top layer . . ."
         ' DoEvents lets the status label repaint before the long pass starts. It also lets other
         ' queued window events run at this point.
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         ' Combine conductive shapes
         Try
@@ -152,7 +152,7 @@ Partial Public Class Main_Form
         ' -----------------------------------------------------------------------------------------
 
         Me.lbl_status.Text = "Combining conductive shapes on the bottom layer . . ."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         ' Combine conductive shapes
         Try
@@ -219,7 +219,7 @@ Partial Public Class Main_Form
         ' -----------------------------------------------------------------------------------------
 
         Me.lbl_status.Text = "Combining Solder Mask shapes on the top layer . . ."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Try
 
@@ -284,7 +284,7 @@ Partial Public Class Main_Form
         ' -----------------------------------------------------------------------------------------
 
         Me.lbl_status.Text = "Combining Solder Mask shapes on the bottom layer . . ."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Try
 
@@ -346,7 +346,7 @@ Partial Public Class Main_Form
         ' -----------------------------------------------------------------------------------------
 
         Me.lbl_status.Text = "Combining Placement Obstructs on the top layer . . ."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Try
 
@@ -409,7 +409,7 @@ Partial Public Class Main_Form
         ' -----------------------------------------------------------------------------------------
 
         Me.lbl_status.Text = "Combining Placement Obstructs on the bottom layer . . ."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Try
 
@@ -470,7 +470,7 @@ Partial Public Class Main_Form
         ' -----------------------------------------------------------------------------------------
 
         Me.lbl_status.Text = "Combining objects is complete."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         ' Releasing the engine reference here means the next call starts with a new engine.
         mskeng = Nothing

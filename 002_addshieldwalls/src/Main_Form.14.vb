@@ -526,11 +526,11 @@ next_iteration:
             lbl_status.Text = "Saving PCB . . ."
             ' DoEvents lets the status label repaint before the save and add_walls block the UI
             ' thread.
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
             doc.Save()
         End If
         lbl_status.Text = "Adding Walls . . ."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         add_walls()
     End Sub
 

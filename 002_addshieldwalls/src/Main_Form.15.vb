@@ -233,7 +233,7 @@ Partial Public Class Main_Form
         If mbx = Windows.Forms.DialogResult.Yes Then
             lbl_status.Text = "Saving PCB . . ."
             ' DoEvents repaints the status label before the save, which blocks the interface.
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
             doc.Save()
         End If
         add_wall_for_shield_around_board_outline()
@@ -338,7 +338,7 @@ Partial Public Class Main_Form
         MyMask.Oversize(minimum_mask_sizing, EMaskEngineOversizeType.emeOversizeTypeRound)
 
         lbl_status.Text = "Clearing conductive areas"
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Dim layer_obj, new_obj As Object
 
@@ -383,7 +383,7 @@ Partial Public Class Main_Form
             doc.TransactionEnd(True)
         End If
         lbl_status.Text = "Done clearing conductive areas"
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         ' Both references are released so that the mask engine object is not held after this
         ' method returns.
         MyMask = Nothing

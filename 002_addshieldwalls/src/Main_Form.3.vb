@@ -11,7 +11,7 @@ Partial Public Class Main_Form
         Dim output_line As Integer
         Dim split_line As String()
 
-        setup_file = Application.StartupPath + "\setup_files\add_shield_walls_setup.txt"
+        setup_file = System.Windows.Forms.Application.StartupPath + "\setup_files\add_shield_walls_setup.txt"
 
         If Not System.IO.File.Exists(setup_file) Then
             msg_txt = "The setup file needed for Add Shield Walls is missing." + vbCrLf + vbCrLf
@@ -19,7 +19,7 @@ Partial Public Class Main_Form
             msg_txt = msg_txt + setup_file + vbCrLf + vbCrLf
             msg_txt = msg_txt + "Please correct this then try again. "
             MsgBox(msg_txt)
-            Application.Exit()
+            System.Windows.Forms.Application.Exit()
         End If
 
 

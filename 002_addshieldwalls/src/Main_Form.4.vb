@@ -7,7 +7,7 @@ Partial Public Class Main_Form
     Public Sub add_walls_with_cutout()
         Dim cll As New ArrayList
         lbl_status.Text = "Creating wall objects from userlayer objects . . ."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         mskeng = Nothing
         mskeng = CreateObject("MGCPCBEngines.MaskEngine", "")
@@ -23,7 +23,7 @@ Partial Public Class Main_Form
         Dim ttmsk As MASKENGINEAUTOMATIONCONTROLLERLib.Mask
         If uls.Count = 0 Then
             lbl_status.Text = "Nothing selected."
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
         Else
 
             Dim w As Double = wall_thickness
@@ -190,7 +190,7 @@ Partial Public Class Main_Form
 
 
         lbl_status.Text = "Done with draw_mask_from_shapes"
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         mod_public_items.Mask = Nothing
         mod_public_items.TempMask = Nothing
         tmsk = Nothing

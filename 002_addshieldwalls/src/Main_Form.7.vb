@@ -20,7 +20,7 @@ Partial Public Class Main_Form
 
         lbl_status.Text = "Clearing Solder Mask . . ."
         ' DoEvents lets the label repaint while the UI thread is busy with the long loop below.
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Try
 
@@ -55,7 +55,7 @@ Partial Public Class Main_Form
                     Next
 
                     pb_status.PerformStep()
-                    Application.DoEvents()
+                    System.Windows.Forms.Application.DoEvents()
                     i = i + 1
                 Next
 
@@ -71,7 +71,7 @@ Partial Public Class Main_Form
         End Try
 
         lbl_status.Text = "Clearing Conductive Areas . . ."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Try
 
@@ -97,7 +97,7 @@ Partial Public Class Main_Form
                     Next
 
                     pb_status.PerformStep()
-                    Application.DoEvents()
+                    System.Windows.Forms.Application.DoEvents()
                     i = i + 1
                 Next
 
@@ -110,7 +110,7 @@ Partial Public Class Main_Form
         End Try
 
         lbl_status.Text = "Clearing User Layer Shield objects . . ."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Try
             If doc.TransactionStart(EPcbDRCMode.epcbDRCModeNone) = True Then
@@ -137,7 +137,7 @@ Partial Public Class Main_Form
                     Next
 
                     pb_status.PerformStep()
-                    Application.DoEvents()
+                    System.Windows.Forms.Application.DoEvents()
                     i = i + 1
                 Next
 
@@ -150,7 +150,7 @@ Partial Public Class Main_Form
         End Try
 
         lbl_status.Text = "Clearing Placement Obstructs . . ."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Try
 
@@ -176,7 +176,7 @@ Partial Public Class Main_Form
                     Next
 
                     pb_status.PerformStep()
-                    Application.DoEvents()
+                    System.Windows.Forms.Application.DoEvents()
                     i = i + 1
                 Next
 
@@ -191,7 +191,7 @@ Partial Public Class Main_Form
         Debug.Print("Done clearing.")
 
         lbl_status.Text = "Done clearing shield objects."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
     End Sub
 

@@ -276,7 +276,7 @@ Partial Public Class Main_Form
         msk_rb = Nothing
         Debug.Print("done with make_wall_with_board_outline")
         lbl_status.Text = "Done adding wall for shield around board outline."
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
     End Sub
 
 

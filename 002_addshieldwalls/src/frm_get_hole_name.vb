@@ -97,7 +97,7 @@ Public Class frm_get_hole_name
 
     Public Sub add_edge_contours()
         My.Forms.Main_Form.lbl_status.Text = "Add Board Outline Contours in progress . . . "
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         Dim contour_arr1_us As Integer
         Dim old_units As Integer = doc.CurrentUnit

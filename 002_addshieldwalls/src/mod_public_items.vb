@@ -779,6 +779,21 @@ Public Module mod_public_items
     End Sub
 
     ''' <summary>
+    ''' Reuses an existing user layer after clearing it, or creates it. In both cases it is turned
+    ''' on in the active view.
+    ''' </summary>
+    Public Sub CreateUserLayer(ByVal UserLayerName As String)
+        Dim ulayer As MGCPCB.UserLayer
+        ulayer = doc.FindUserLayer(UserLayerName)
+        If ulayer Is Nothing Then
+            ulayer = doc.SetupParameter.PutUserLayer(UserLayerName)
+        Else
+            clear_user_layer(UserLayerName)
+        End If
+        doc.ActiveView.DisplayControl.UserLayer(UserLayerName) = True
+    End Sub
+
+    ''' <summary>
     ''' Returns (vec . shadow / shadow . shadow) * shadow; vec (3, 4) on shadow (2, 0) gives (3, 0).
     ''' A zero-length shadow returns the origin instead of dividing by zero.
     ''' </summary>

@@ -87,15 +87,6 @@ Public Interface IMGCPCBMountingHole
 
 End Interface
 
-''' <summary>
-''' DispId 0 is the COM default member, and DefaultMember mirrors that for .NET callers.
-''' </summary>
-<ComImport(), System.Reflection.DefaultMember("Name"), Guid("E972C9A3-D5F6-4B04-8FE7-EDEDEDEDED37")>
-Public Interface IMGCPCBPadstackObject
-    <DispId(0)> ReadOnly Property Name() As String
-
-End Interface
-
 <ComImport(), Guid("E972C9A3-D5F6-4B04-8FE7-EDEDEDEDED0D")>
 Public Interface IMGCPCBVia
     Inherits IMGCPCBPadstackObject

@@ -125,7 +125,7 @@ Namespace Licensing
                     ApplyRevocationCheck()
                 End If
                 If (StateFlags And ObjectFlags.Flag6) <> 0 Then
-                    If Not TryValidate() Then
+                    If Not TryValidate(Nothing) Then
                         Options = Options Or ExportOptions.Flag3
                     End If
                 End If

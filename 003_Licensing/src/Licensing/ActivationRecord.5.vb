@@ -234,7 +234,7 @@ Partial Friend Class ActivationRecord
             ' clears every recorded error.
             _kind = value
             Options = ExportOptions.Flag0
-            Edition = Status.Idle
+            Edition = Licensing.Status.Idle
             Me.Dispose3()
             _errors.Clear()
         End Set

@@ -428,7 +428,7 @@ Partial Friend Class ActivationRecord
             ApplySecret(secretBytes)
             ProductCode2 = String.Empty
             Options = ExportOptions.None
-            Edition = Status.Paused
+            Edition = Licensing.Status.Paused
 
             result = True
         Catch

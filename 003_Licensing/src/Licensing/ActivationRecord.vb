@@ -20,15 +20,6 @@ Partial Friend Class ActivationRecord
 	Private _createdStamp As CacheTimestamp
 	Friend Options As ExportOptions
 
-	Public Property Invalidated As Boolean
-	Public Property IsHidden As Boolean
-	Public Property IsOffline As Boolean
-	Public Property IsNetworked As Boolean
-	Public Property IsCompressed As Boolean
-	Public Property Compressed As Boolean
-	Friend ReadOnly Property Cell As UsageTracker
-	Public Property Encrypted As Boolean
-
 	Public Property TimeoutMinutes As Short
 		Get
 			ValidateLicense2()

@@ -46,7 +46,7 @@ Public Class assyref_interactive
 
         lbl_status.Text = "Working"
         ' DoEvents lets the label repaint as Working before the loop holds the UI thread.
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         Dim components As Components
         components = CadAutomation.ActiveDocument.Components(
                 EPcbSelectionType.epcbSelectSelected,
@@ -182,7 +182,7 @@ Public Class assyref_interactive
         ' TextRect.x and TextRect.y are read only after resize_rct, so the offsets below use the
         ' resized spans. The height is seeded with the text height times h_factor.
         TextRect = get_rekt(fabtxt_obj)
-        TextRect.h = (fabtxt_obj.Format.Height(EPcbUnit.epcbUnitCurrent)) * h_factor
+        TextRect.Height = (fabtxt_obj.Format.Height(EPcbUnit.epcbUnitCurrent)) * h_factor
         mode = 1
         resize_rct()
 
@@ -245,10 +245,10 @@ Public Class assyref_interactive
 
 
         ' Draw scaled rectangle
-        Dim rect_minx As Double = TextRect.cx - (TextRect.x / 2)
-        Dim rect_miny As Double = TextRect.cy - (TextRect.y / 2)
-        Dim rect_maxx As Double = TextRect.cx + (TextRect.x / 2)
-        Dim rect_maxy As Double = TextRect.cy + (TextRect.y / 2)
+        Dim rect_minx As Double = TextRect.CenterX - (TextRect.x / 2)
+        Dim rect_miny As Double = TextRect.CenterY - (TextRect.y / 2)
+        Dim rect_maxx As Double = TextRect.CenterX + (TextRect.x / 2)
+        Dim rect_maxy As Double = TextRect.CenterY + (TextRect.y / 2)
 
         ReDim arr(2, 4)
         arr(0, 0) = rect_minx : arr(1, 0) = rect_miny : arr(2, 0) = 0
@@ -1428,15 +1428,15 @@ Public Class assyref_interactive
                     TextRect = Nothing
                     TextRect = get_rekt(fabtext)
 
-                    TextRect.h = (fabtext.Format.Height(EPcbUnit.epcbUnitCurrent)) * l_factor
+                    TextRect.Height = (fabtext.Format.Height(EPcbUnit.epcbUnitCurrent)) * l_factor
                     mode = 1
                     resize_rct()
                     ' minx..maxy are overwritten here with the text rectangle bounds, replacing
                     ' the part extents.
-                    minx = TextRect.cx - (TextRect.x / 2)
-                    miny = TextRect.cy - (TextRect.y / 2)
-                    maxx = TextRect.cx + (TextRect.x / 2)
-                    maxy = TextRect.cy + (TextRect.y / 2)
+                    minx = TextRect.CenterX - (TextRect.x / 2)
+                    miny = TextRect.CenterY - (TextRect.y / 2)
+                    maxx = TextRect.CenterX + (TextRect.x / 2)
+                    maxy = TextRect.CenterY + (TextRect.y / 2)
                     texto = New Object(2, 4) {}
                     texto(0, 0) = minx : texto(1, 0) = miny : texto(2, 0) = 0
                     texto(0, 1) = maxx : texto(1, 1) = miny : texto(2, 1) = 0

@@ -145,7 +145,7 @@ Partial Public Class Main_Form
             e = placement_outline.Extrema
         End If
 
-        vw.SetExtentsEx(e(MGCPCB.EPcbUnit.epcbUnitCurrent), e.MinY(MGCPCB.EPcbUnit.epcbUnitCurrent), e.MaxX(MGCPCB.EPcbUnit.epcbUnitCurrent), e.MaxY(MGCPCB.EPcbUnit.epcbUnitCurrent), True, MGCPCB.EPcbUnit.epcbUnitCurrent)
+        vw.SetExtentsEx(e.MinX(MGCPCB.EPcbUnit.epcbUnitCurrent), e.MinY(MGCPCB.EPcbUnit.epcbUnitCurrent), e.MaxX(MGCPCB.EPcbUnit.epcbUnitCurrent), e.MaxY(MGCPCB.EPcbUnit.epcbUnitCurrent), True, MGCPCB.EPcbUnit.epcbUnitCurrent)
 
     End Sub
 
@@ -535,7 +535,7 @@ Partial Public Class Main_Form
             comp.Selected = True
             one_comp_ref = comp.RefDes
             Debug.Print("Selected component " + comp.RefDes)
-            comps = CadAutomation.ActiveDocument(MGCPCB.EPcbSelectionType.epcbSelectAll, MGCPCB.EPcbComponentType.epcbCompAll, MGCPCB.EPcbCelltype.epcbCelltypeAll, one_comp_ref)
+            comps = CadAutomation.ActiveDocument.Components(MGCPCB.EPcbSelectionType.epcbSelectAll, MGCPCB.EPcbComponentType.epcbCompAll, MGCPCB.EPcbCelltype.epcbCelltypeAll, one_comp_ref)
             Debug.Print("Found " + CStr(comps.Count) + " components")
             ' This run must not inherit a stop request from a previous run.
             terminate = False

@@ -12,14 +12,14 @@ Partial Public Class Main_Form
         StatusLabel.Text = str
         ' Pumps pending window messages so the new status text repaints before the caller carries
         ' on with work on the UI thread.
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
     End Sub
 
     Public Sub set_pb(n As Integer)
         pb_status.Value = n
         ' Value must lie between the bar's Minimum and Maximum, or an exception is thrown.
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
     End Sub
     Public Sub add_list_item(str As String)
 
@@ -38,7 +38,7 @@ Partial Public Class Main_Form
             ' writes.
             save_error_list()
 
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
         End If
 
 
@@ -86,7 +86,7 @@ scripting_helper.ReadStringTableString(OurResID.No_PCB_document_), Windows.Forms
 
         End If
 
-        Dim comps As Components = CadAutomation.ActiveDocument(EPcbSelectionType.epcbSelectAll, EPcbComponentType.epcbCompAll, EPcbCelltype.epcbCelltypePackage, "")
+        Dim comps As Components = CadAutomation.ActiveDocument.Components(EPcbSelectionType.epcbSelectAll, EPcbComponentType.epcbCompAll, EPcbCelltype.epcbCelltypePackage, "")
 
         get_reflist_to_show(comps)
         ' Drops the collection reference once the designator list has been built from it.

@@ -22,7 +22,7 @@ Partial Public Class Main_Form
         Dim message As String
         Dim result As DialogResult
 
-        startup_path = Application.StartupPath & "\support_files\"
+        startup_path = System.Windows.Forms.Application.StartupPath & "\support_files\"
 
         in_path = startup_path & "config.txt"
 

@@ -271,7 +271,7 @@ Partial Public Class Main_Form
                 ' Int truncates the percentage, so 3 of 8 gives 37.
                 pb_value = Int((comp_cnt / orig_comp_count) * 100)
                 pb_status.Invoke(New set_pb_value(AddressOf set_pb), New Object() {pb_value})
-                Application.DoEvents()
+                System.Windows.Forms.Application.DoEvents()
 next_comp:
                 comp = Nothing
 

@@ -291,7 +291,7 @@ Partial Public Class Main_Form
                     ' inside a large circle outline. Example: half-sizes 30 and 10 give a diagonal
                     ' of sqrt(60^2 + 20^2) = 63.2, so a circle of radius 40 (diameter 80) is
                     ' skipped.
-                    If (g_line(EPcbUnit.epcbUnitCurrent) - rct.CenterX > 2 Or g_line.CircleY(EPcbUnit.epcbUnitCurrent) - rct.CenterY > 2) AndAlso coll_radius < (2.0 * g_line.CircleR(EPcbUnit.epcbUnitCurrent)) Then
+                    If (g_line.CircleX(EPcbUnit.epcbUnitCurrent) - rct.CenterX > 2 Or g_line.CircleY(EPcbUnit.epcbUnitCurrent) - rct.CenterY > 2) AndAlso coll_radius < (2.0 * g_line.CircleR(EPcbUnit.epcbUnitCurrent)) Then
                         GoTo 1
                     End If
 
@@ -430,7 +430,7 @@ Partial Public Class Main_Form
 
         ' The inputs are read on the UI thread first. The placement runs on a background thread,
         ' so it does not keep the process alive when the form closes.
-        worker = New System.Threading.Thread(AddressOf RunSilkRefdesPlacement)
+        worker = New System.Threading.Thread(AddressOf place_silk_refdes)
         worker.IsBackground = True 'run the thread in background
         worker.Start()
 

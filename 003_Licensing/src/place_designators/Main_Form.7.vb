@@ -101,7 +101,7 @@ Partial Public Class Main_Form
                             Catch ex As Exception
                                 Dim str1 As String = "cannot access the silkscreen font" & VB.Constants.vbCr & "please install this font"
                                 Dim userquery As MsgBoxResult = MsgBox(str1, MsgBoxStyle.OkCancel)
-                                Application.Exit()
+                                System.Windows.Forms.Application.Exit()
                             End Try
 
                             fabtxt.Format.Width(EPcbUnit.epcbUnitCurrent) = set_stroke_width(fabtxt.Format.Height(EPcbUnit.epcbUnitCurrent), "")
@@ -137,7 +137,7 @@ Partial Public Class Main_Form
                             Catch ex As Exception
                                 Dim str1 As String = "cannot access the silkscreen font" & VB.Constants.vbCr & "please install this font"
                                 MsgBox(str1, MsgBoxStyle.OkCancel)
-                                Application.Exit()
+                                System.Windows.Forms.Application.Exit()
                             End Try
 
                             movesilktext(fabtxt, orientation, comp.Side)
@@ -159,7 +159,7 @@ getout3:
             'added pb
             pb_value = Int(c0 / c1 * 100)
             pb_status.Invoke(New set_pb_value(AddressOf set_pb), pb_value)
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
 getout1:
             comp = Nothing
 
@@ -307,7 +307,7 @@ getout1:
         fabtxt_obj.Format.Width(EPcbUnit.epcbUnitCurrent) = stroke_width
 
         For j = silk_refdes_ht_start To min_silk_refdes_ht Step refdes_ht_steps
-            TextRect.h = j
+            TextRect.Height = j
             Call resize_rct()
 
             If silk_basic_place_horizontal(fabtxt_name) = True Then
@@ -321,7 +321,7 @@ getout1:
         Call rotate_rct_to_90(side)
 
         For j = silk_refdes_ht_start To min_silk_refdes_ht Step refdes_ht_steps
-            TextRect.h = j
+            TextRect.Height = j
             Call resize_rct()
 
             If silk_basic_place_horizontal(fabtxt_name) = True Then
@@ -347,7 +347,7 @@ getout1:
                 End If
 
                 chgsides = False
-                TextRect.h = j
+                TextRect.Height = j
                 Call resize_rct()
 
 label5a:
@@ -383,7 +383,7 @@ label5a:
                     GoTo getout2
                 End If
 
-                If TextRect.o = 0 Then
+                If TextRect.Offset = 0 Then
                     Call rotate_rct_to_90(side)
                 Else
                     Call rotate_rct_to_0()
@@ -434,11 +434,11 @@ getout2:
 
 place_it:
 
-        ' TextRect.cx and cy are centres, which match the centre justification set on the text.
-        fabtxt_obj.PositionX(EPcbUnit.epcbUnitCurrent) = TextRect.cx
-        fabtxt_obj.PositionY(EPcbUnit.epcbUnitCurrent) = TextRect.cy
-        fabtxt_obj.Format.Height(EPcbUnit.epcbUnitCurrent) = TextRect.h
-        stroke_width = set_stroke_width(TextRect.h, refdes2_parsed)
+        ' TextRect.CenterX and CenterY are centres, which match the centre justification set on the text.
+        fabtxt_obj.PositionX(EPcbUnit.epcbUnitCurrent) = TextRect.CenterX
+        fabtxt_obj.PositionY(EPcbUnit.epcbUnitCurrent) = TextRect.CenterY
+        fabtxt_obj.Format.Height(EPcbUnit.epcbUnitCurrent) = TextRect.Height
+        stroke_width = set_stroke_width(TextRect.Height, refdes2_parsed)
 
         ' Texts starting with "COMMA" in any case get twice the stroke width.
         If InStr(UCase(fabtxt_obj.TextString), "COMMA") = 1 Then
@@ -447,7 +447,7 @@ place_it:
             fabtxt_obj.Format.Width(EPcbUnit.epcbUnitCurrent) = stroke_width
         End If
 
-        fabtxt_obj.Format.Orientation(EPcbAngleUnit.epcbAngleUnitDegrees) = TextRect.o
+        fabtxt_obj.Format.Orientation(EPcbAngleUnit.epcbAngleUnitDegrees) = TextRect.Offset
 
         ' A locked text is skipped by process_silk_designators on later runs.
         If lock_when_placed = True Then
@@ -535,8 +535,8 @@ getout0:
         'left side, vertically centered
         cx2 = xctr - w - TextRect.x - gap
         cy2 = yctr
-        TextRect.cx = cx2
-        TextRect.cy = cy2
+        TextRect.CenterX = cx2
+        TextRect.CenterY = cy2
         If check_silk_text(id, "basic") = True Then
             Return (True)
         End If
@@ -544,8 +544,8 @@ getout0:
         'right side, vertically centered
         cx2 = xctr + w + TextRect.x + gap
         cy2 = yctr
-        TextRect.cx = cx2
-        TextRect.cy = cy2
+        TextRect.CenterX = cx2
+        TextRect.CenterY = cy2
         If check_silk_text(id, "basic") = True Then
             Return (True)
         End If
@@ -553,8 +553,8 @@ getout0:
         'top side, horizontally centered
         cx2 = xctr
         cy2 = yctr - (h) - TextRect.y - gap
-        TextRect.cx = cx2
-        TextRect.cy = cy2
+        TextRect.CenterX = cx2
+        TextRect.CenterY = cy2
         If check_silk_text(id, "basic") = True Then
             Return (True)
         End If
@@ -562,8 +562,8 @@ getout0:
         'bottom side, horizontally centered
         cx2 = xctr
         cy2 = yctr + h + TextRect.y + gap
-        TextRect.cx = cx2
-        TextRect.cy = cy2
+        TextRect.CenterX = cx2
+        TextRect.CenterY = cy2
         If check_silk_text(id, "basic") = True Then
             Return (True)
         End If
@@ -613,16 +613,16 @@ getout0:
         scan_step = Int((w + dist_past_part_edge) / scan_steps)
         ' i is an Integer, so candidate x positions are whole units.
         For i = (xctr) To minx_offset - dist_past_part_edge Step -scan_step
-            TextRect.cx = i
-            TextRect.cy = cy2
+            TextRect.CenterX = i
+            TextRect.CenterY = cy2
             If check_silk_text(id, "bottom") = True Then
                 Return True
             End If
         Next
 
         For i = (xctr) To maxx_offset + dist_past_part_edge Step scan_step
-            TextRect.cx = i
-            TextRect.cy = cy2
+            TextRect.CenterX = i
+            TextRect.CenterY = cy2
             If check_silk_text(id, "bottom") = True Then
                 Return True
             End If

@@ -1,4 +1,5 @@
 Namespace place_designators
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class Main_Form
     Inherits System.Windows.Forms.Form
 

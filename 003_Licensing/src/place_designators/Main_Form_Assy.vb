@@ -97,7 +97,7 @@ Partial Public Class Main_Form
 
         TextRect = Nothing
         TextRect = get_rekt(fabtxt_obj)
-        TextRect.h = RefdesHeightAlt
+        TextRect.Height = RefdesHeightAlt
         mode = 1
         resize_rct()
 
@@ -118,7 +118,7 @@ Partial Public Class Main_Form
         step_scan = step_scan * -1
 
         For ty = RefdesHeightAlt To h_limit Step step_scan
-            TextRect.h = ty
+            TextRect.Height = ty
             resize_rct()
             pass_check = False
             If assy_center_place_full_size() Then
@@ -138,7 +138,7 @@ Partial Public Class Main_Form
         End If
         TextRect = Nothing
         TextRect = get_rekt(fabtxt_obj)
-        TextRect.h = RefdesHeightAlt
+        TextRect.Height = RefdesHeightAlt
         mode = 2
         resize_rct()
 
@@ -151,7 +151,7 @@ Partial Public Class Main_Form
         End If
 
         For ty = RefdesHeightAlt To h_limit Step step_scan
-            TextRect.h = ty
+            TextRect.Height = ty
             resize_rct()
             pass_check = False
             If assy_center_place_full_size() Then
@@ -163,7 +163,7 @@ Partial Public Class Main_Form
         fabtxt_obj.Format.Orientation(MGCPCB.EPcbAngleUnit.epcbAngleUnitDegrees) = 0
         TextRect = Nothing
         TextRect = get_rekt(fabtxt_obj)
-        TextRect.h = RefdesHeightAlt
+        TextRect.Height = RefdesHeightAlt
         mode = 3
         resize_rct()
 
@@ -189,7 +189,7 @@ Partial Public Class Main_Form
         If step_scan < 3 Then step_scan = 3
         step_scan = step_scan * -1
         For ty = assy_refdes_ht_start To min_assy_refdes_ht Step step_scan
-            TextRect.h = ty
+            TextRect.Height = ty
             resize_rct()
             pass_check = False
             If TextRect.x * 2 < (maxx - minx) Then
@@ -212,7 +212,7 @@ Partial Public Class Main_Form
         TextRect = Nothing
         TextRect = get_rekt(fabtxt_obj)
         For ty = assy_refdes_ht_start To min_assy_refdes_ht Step step_scan
-            TextRect.h = ty
+            TextRect.Height = ty
             resize_rct()
             pass_check = False
             If TextRect.y * 2 < (maxy - miny) Then
@@ -231,7 +231,7 @@ Partial Public Class Main_Form
         TextRect = Nothing
         TextRect = get_rekt(fabtxt_obj)
         For ty = assy_refdes_ht_start To min_assy_refdes_ht Step step_scan
-            TextRect.h = ty
+            TextRect.Height = ty
             resize_rct()
             pass_check = False
             If assy_basic_place_horizontal() Then
@@ -245,7 +245,7 @@ Partial Public Class Main_Form
         rotate_rct_to_90(side)
 
         For ty = assy_refdes_ht_start To min_assy_refdes_ht Step step_scan
-            TextRect.h = ty
+            TextRect.Height = ty
             resize_rct()
             pass_check = False
             If assy_basic_place_horizontal() Then
@@ -259,7 +259,7 @@ Partial Public Class Main_Form
         For ty = assy_refdes_ht_start To min_assy_refdes_ht Step step_scan
             If ltr_orient = 0 Then rotate_rct_to_0() Else rotate_rct_to_90(side)
             end_loop_outer = False
-            TextRect.h = ty
+            TextRect.Height = ty
             resize_rct()
             ' Runs twice for each height: once in the current orientation and once in the other.
             ' end_loop_outer is set after the first rotation and ends the loop on the second pass.
@@ -290,7 +290,7 @@ Partial Public Class Main_Form
                     end_loop_outer = False
                     Exit Do
                 End If
-                If TextRect.o = 0 Then
+                If TextRect.Offset = 0 Then
                     rotate_rct_to_90(side)
                 Else
                     rotate_rct_to_0()
@@ -323,10 +323,10 @@ Partial Public Class Main_Form
 
 ' TextRect holds the accepted center, height and orientation.
 apply_placement:
-        fabtxt_obj.PositionX(MGCPCB.EPcbUnit.epcbUnitCurrent) = TextRect.cx
-        fabtxt_obj.PositionY(MGCPCB.EPcbUnit.epcbUnitCurrent) = TextRect.cy
-        fabtxt_obj.Format.Height(MGCPCB.EPcbUnit.epcbUnitCurrent) = TextRect.h
-        fabtxt_obj.Format.Orientation(MGCPCB.EPcbAngleUnit.epcbAngleUnitDegrees) = TextRect.o
+        fabtxt_obj.PositionX(MGCPCB.EPcbUnit.epcbUnitCurrent) = TextRect.CenterX
+        fabtxt_obj.PositionY(MGCPCB.EPcbUnit.epcbUnitCurrent) = TextRect.CenterY
+        fabtxt_obj.Format.Height(MGCPCB.EPcbUnit.epcbUnitCurrent) = TextRect.Height
+        fabtxt_obj.Format.Orientation(MGCPCB.EPcbAngleUnit.epcbAngleUnitDegrees) = TextRect.Offset
 
     End Sub
 
@@ -336,8 +336,8 @@ apply_placement:
     ''' </summary>
     Public Function assy_center_place_full_size() As Boolean
 
-        TextRect.cx = (minx + maxx) / 2
-        TextRect.cy = (miny + maxy) / 2
+        TextRect.CenterX = (minx + maxx) / 2
+        TextRect.CenterY = (miny + maxy) / 2
 
         pass_check = False
         check_assy_text(TextRect)
@@ -351,8 +351,8 @@ apply_placement:
         Dim i As Integer
         Dim j, k, h, r, center_ht As Double
 
-        TextRect.cx = (minx + maxx) / 2
-        TextRect.cy = (miny + maxy) / 2
+        TextRect.CenterX = (minx + maxx) / 2
+        TextRect.CenterY = (miny + maxy) / 2
 
         pass_check = False
         check_assy_text(TextRect)
@@ -369,8 +369,8 @@ apply_placement:
         scan_step = Int((r - center_ht) / 5)
         h = Round((maxy + miny) / 2)
         For i = CInt(center_ht) To CInt(r) Step scan_step
-            TextRect.cx = i
-            TextRect.cy = h
+            TextRect.CenterX = i
+            TextRect.CenterY = h
 
             pass_check = False
             check_assy_text(TextRect)
@@ -382,8 +382,8 @@ apply_placement:
 
         r = minx - gap
         For i = CInt(center_ht) To CInt(r) Step -scan_step
-            TextRect.cx = i
-            TextRect.cy = h
+            TextRect.CenterX = i
+            TextRect.CenterY = h
 
             pass_check = False
             check_assy_text(TextRect)
@@ -400,8 +400,8 @@ apply_placement:
         Dim i As Integer
         Dim j, k, h, r, center_ht As Double
 
-        TextRect.cx = (minx + maxx) / 2
-        TextRect.cy = (miny + maxy) / 2
+        TextRect.CenterX = (minx + maxx) / 2
+        TextRect.CenterY = (miny + maxy) / 2
 
         pass_check = False
         check_assy_text(TextRect)
@@ -418,8 +418,8 @@ apply_placement:
         scan_step = Int((r - h) / 5)
 
         For i = CInt(h) To CInt(r) Step scan_step
-            TextRect.cx = center_ht
-            TextRect.cy = i
+            TextRect.CenterX = center_ht
+            TextRect.CenterY = i
 
             pass_check = False
             check_assy_text(TextRect)
@@ -431,8 +431,8 @@ apply_placement:
 
         r = miny - gap
         For i = CInt(h) To CInt(r) Step -scan_step
-            TextRect.cx = center_ht
-            TextRect.cy = i
+            TextRect.CenterX = center_ht
+            TextRect.CenterY = i
 
             pass_check = False
             check_assy_text(TextRect)
@@ -460,8 +460,8 @@ apply_placement:
 
         x = center_x - half_width - TextRect.x - gap
         y = center_y
-        TextRect.cx = x
-        TextRect.cy = y
+        TextRect.CenterX = x
+        TextRect.CenterY = y
 
         pass_check = False
         check_assy_text(TextRect)
@@ -471,8 +471,8 @@ apply_placement:
 
         x = center_x + half_width + TextRect.x + gap
         y = center_y
-        TextRect.cx = x
-        TextRect.cy = y
+        TextRect.CenterX = x
+        TextRect.CenterY = y
 
         pass_check = False
         check_assy_text(TextRect)
@@ -482,8 +482,8 @@ apply_placement:
 
         x = center_x
         y = center_y - half_height - TextRect.y - gap
-        TextRect.cx = x
-        TextRect.cy = y
+        TextRect.CenterX = x
+        TextRect.CenterY = y
 
         pass_check = False
         check_assy_text(TextRect)
@@ -493,8 +493,8 @@ apply_placement:
 
         x = center_x
         y = center_y + half_height + TextRect.y + gap
-        TextRect.cx = x
-        TextRect.cy = y
+        TextRect.CenterX = x
+        TextRect.CenterY = y
 
         pass_check = False
         check_assy_text(TextRect)
@@ -533,8 +533,8 @@ apply_placement:
         ' covers the center-to-left half first, then center to right.
         scan_step = Int((half_width + dist_past_part_edge) / 5)
         For i = CInt(center_x) To CInt(center_left - dist_past_part_edge) Step -scan_step
-            TextRect.cx = i
-            TextRect.cy = y
+            TextRect.CenterX = i
+            TextRect.CenterY = y
             pass_check = False
             check_assy_text(TextRect)
             If pass_check Then
@@ -542,8 +542,8 @@ apply_placement:
             End If
         Next
         For i = CInt(center_x) To CInt(center_right + dist_past_part_edge) Step scan_step
-            TextRect.cx = i
-            TextRect.cy = y
+            TextRect.CenterX = i
+            TextRect.CenterY = y
             pass_check = False
             check_assy_text(TextRect)
             If pass_check Then
@@ -576,8 +576,8 @@ apply_placement:
 
         scan_step = Int((half_width + dist_past_part_edge) / 5)
         For i = CInt(center_x) To CInt(center_left - dist_past_part_edge) Step -scan_step
-            TextRect.cx = i
-            TextRect.cy = y
+            TextRect.CenterX = i
+            TextRect.CenterY = y
             pass_check = False
             check_assy_text(TextRect)
             If pass_check Then
@@ -585,8 +585,8 @@ apply_placement:
             End If
         Next
         For i = CInt(center_x) To CInt(center_right + dist_past_part_edge) Step scan_step
-            TextRect.cx = i
-            TextRect.cy = y
+            TextRect.CenterX = i
+            TextRect.CenterY = y
             pass_check = False
             check_assy_text(TextRect)
             If pass_check Then
@@ -621,8 +621,8 @@ apply_placement:
         scan_step = Int((half_height + dist_past_part_edge) / 5)
         ' The left-side scan moves upward from center first, then downward.
         For i = CInt(center_y) To CInt(center_top + dist_past_part_edge) Step scan_step
-            TextRect.cx = x
-            TextRect.cy = i
+            TextRect.CenterX = x
+            TextRect.CenterY = i
             pass_check = False
             check_assy_text(TextRect)
             If pass_check Then
@@ -632,8 +632,8 @@ apply_placement:
         Next
 
         For i = CInt(center_y) To CInt(center_bottom - dist_past_part_edge) Step -scan_step
-            TextRect.cx = x
-            TextRect.cy = i
+            TextRect.CenterX = x
+            TextRect.CenterY = i
             pass_check = False
             check_assy_text(TextRect)
             If pass_check Then

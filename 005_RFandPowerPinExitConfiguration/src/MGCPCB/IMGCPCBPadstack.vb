@@ -12,11 +12,10 @@ Public Interface IMGCPCBPin
     <DispId(0)> _
     Shadows ReadOnly Property Name() As <MarshalAs(UnmanagedType.BStr)> String
     ''' <summary>
-    ''' As the default property, pin(unit) reads PositionX; leaving out the unit uses the current
-    ''' unit.
+    ''' Leaving out the unit uses the current unit.
     ''' </summary>
     <DispId(2)> _
-    Shadows Default Property PositionX(<[In]()> Optional ByVal eUnit As EPcbUnit = EPcbUnit.epcbUnitCurrent) As Double
+    Shadows Property PositionX(<[In]()> Optional ByVal eUnit As EPcbUnit = EPcbUnit.epcbUnitCurrent) As Double
     <DispId(3)> _
     Shadows Property PositionY(<[In]()> Optional ByVal eUnit As EPcbUnit = EPcbUnit.epcbUnitCurrent) As Double
     <DispId(8)> _
@@ -35,7 +34,7 @@ Public Interface IMGCPCBPadstackObject
     <DispId(0)> _
     ReadOnly Property Name() As <MarshalAs(UnmanagedType.BStr)> String
     <DispId(2)> _
-    Default Property PositionX(<[In]()> Optional ByVal eUnit As EPcbUnit = EPcbUnit.epcbUnitCurrent) As Double
+    Property PositionX(<[In]()> Optional ByVal eUnit As EPcbUnit = EPcbUnit.epcbUnitCurrent) As Double
     <DispId(3)> _
     Property PositionY(<[In]()> Optional ByVal eUnit As EPcbUnit = EPcbUnit.epcbUnitCurrent) As Double
     <DispId(16)> _

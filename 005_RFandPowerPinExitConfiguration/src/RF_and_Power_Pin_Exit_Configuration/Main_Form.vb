@@ -400,7 +400,7 @@ Partial Public Class Main_Form
                 extension = 0.2
             End If
 
-            If extension <= 0 And extension >= 1 Then
+            If extension <= 0 Or extension >= 1 Then
                 txt_extension.Text = ""
                 Exit Sub
             End If
@@ -488,6 +488,7 @@ Partial Public Class Main_Form
             ' their defaults.
             add_bend = False
             trace_width = 0
+            width_override = False
 
             clg_file_contents = read_file(Automation_Module.file_path)
 
@@ -1777,6 +1778,9 @@ Partial Public Class Main_Form
             End If
 
             int3 = line_intersection_with_line(l1, l3)
+            If int3.status <> "INTERSECTION" Then
+                Return False
+            End If
 
             l1.x2 = int1.pt.x
             l1.y2 = int1.pt.y

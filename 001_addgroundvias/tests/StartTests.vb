@@ -1,0 +1,35 @@
+Imports System.IO
+Imports Xunit
+
+Public Class StartTests
+    Private Shared ReadOnly Prog As Reflection.Assembly = GetType(add_ground_vias.MainForm).Assembly
+
+    <Fact>
+    Public Sub Start_WithoutLicenceFile_Refuses()
+        Dim home = Path.Combine(Path.GetTempPath(), "nolicence_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(home)
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", home)
+        Using form As New add_ground_vias.MainForm, w As New ModalWatcher
+            Assert.False(form.get_license())
+            Assert.Contains("No license code has been applied", w.AllText)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Shown_BehindTheChecks_FillsListsAndUnitFromDesign()
+        LoadDesign("sample")
+        Dim app As New MGCPCB.Application
+        SetGlobal(Prog, "Automation_Module", "app", app)
+        SetGlobal(Prog, "Automation_Module", "doc", app.ActiveDocument)
+        Using form As New add_ground_vias.MainForm, w As New ModalWatcher
+            Run(form, "MainForm_Shown", form, EventArgs.Empty)
+            Assert.Equal("", w.AllText)
+            Dim nets = CType(Field(form, "cbo_ground_plane_net"), ComboBox)
+            Assert.Contains("DP_P", nets.Items.Cast(Of String)())
+            Assert.Equal("GND", nets.Text)
+            Assert.Equal({"VIA_0.5_0.25", "VIA_0.6_0.3", "VIA_L1_L2"}, CType(Field(form, "cbo_select_via"), ComboBox).Items.Cast(Of String)().ToArray())
+            Assert.Equal({"1 - 4", "1 - 2"}, CType(Field(form, "cbo_via_span"), ComboBox).Items.Cast(Of String)().ToArray())
+            Assert.Equal("Current Design Units: mm", CType(Field(form, "lbl_units"), Label).Text)
+        End Using
+    End Sub
+End Class

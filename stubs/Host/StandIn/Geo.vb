@@ -1,0 +1,58 @@
+' Part of the host stand-in's design model (see Design.vb): plain geometry helpers (file unit).
+Namespace StandIn
+    Public Module Geo
+        Public Function InPolygon(pts As List(Of Double()), x As Double, y As Double) As Boolean
+            Dim inside = False
+            Dim n = pts.Count
+            For i = 0 To n - 1
+                Dim a = pts(i), b = pts((i + 1) Mod n)
+                If (a(1) > y) <> (b(1) > y) AndAlso x < (b(0) - a(0)) * (y - a(1)) / (b(1) - a(1)) + a(0) Then inside = Not inside
+            Next
+            Return inside
+        End Function
+
+        Public Function SegDistance(px As Double, py As Double, a As Double(), b As Double()) As Double
+            Dim dx = b(0) - a(0), dy = b(1) - a(1)
+            Dim l2 = dx * dx + dy * dy
+            Dim t = If(l2 = 0, 0, Math.Max(0, Math.Min(1, ((px - a(0)) * dx + (py - a(1)) * dy) / l2)))
+            Return Math.Sqrt((px - a(0) - t * dx) ^ 2 + (py - a(1) - t * dy) ^ 2)
+        End Function
+
+        ''' <summary>Distance from a point to a polyline (0 inside when closed).</summary>
+        Public Function PathDistance(pts As List(Of Double()), x As Double, y As Double, closed As Boolean) As Double
+            If pts.Count = 0 Then Return Double.MaxValue
+            If closed AndAlso pts.Count > 2 AndAlso InPolygon(pts, x, y) Then Return 0
+            If pts.Count = 1 Then Return Math.Sqrt((x - pts(0)(0)) ^ 2 + (y - pts(0)(1)) ^ 2)
+            Dim best = Double.MaxValue
+            For i = 0 To pts.Count - 2
+                best = Math.Min(best, SegDistance(x, y, pts(i), pts(i + 1)))
+            Next
+            If closed Then best = Math.Min(best, SegDistance(x, y, pts(pts.Count - 1), pts(0)))
+            Return best
+        End Function
+
+        ''' <summary>A closed polygon of a circle (first point repeated at the end).</summary>
+        Public Function CirclePoints(cx As Double, cy As Double, r As Double, Optional n As Integer = 32) As List(Of Double())
+            Dim res As New List(Of Double())
+            For i = 0 To n
+                Dim a = 2 * Math.PI * (i Mod n) / n
+                res.Add({cx + r * Math.Cos(a), cy + r * Math.Sin(a), 0})
+            Next
+            Return res
+        End Function
+
+        ''' <summary>A closed rectangle w by h centred on cx, cy, turned by rot degrees.</summary>
+        Public Function RectPoints(cx As Double, cy As Double, w As Double, h As Double, rot As Double) As List(Of Double())
+            Dim res As New List(Of Double())
+            Dim c = Math.Cos(rot * Math.PI / 180), s = Math.Sin(rot * Math.PI / 180)
+            For Each p In New Double()() {New Double() {-w / 2, -h / 2}, New Double() {w / 2, -h / 2}, New Double() {w / 2, h / 2}, New Double() {-w / 2, h / 2}, New Double() {-w / 2, -h / 2}}
+                res.Add({cx + p(0) * c - p(1) * s, cy + p(0) * s + p(1) * c, 0})
+            Next
+            Return res
+        End Function
+
+        Public Function BoxesTouch(a As Double(), b As Double()) As Boolean
+            Return a IsNot Nothing AndAlso b IsNot Nothing AndAlso a(0) <= b(2) AndAlso b(0) <= a(2) AndAlso a(1) <= b(3) AndAlso b(1) <= a(3)
+        End Function
+    End Module
+End Namespace
