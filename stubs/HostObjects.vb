@@ -1,13 +1,13 @@
 ' Stands in for the Visual Basic runtime's GetObject(, ProgId) attach to a running automation
 ' server, which Mono cannot do: it attaches to the running host stand-in (stubs/Host) instead,
-' finding the class by its ProgId attribute (a trailing version number such as ".863" is ignored).
+' finding the class by its ProgId attribute (trailing version numbers such as ".863" or ".10.0" are ignored).
 ' The host "runs" when the environment variable PCB_DESIGN names a design file; otherwise the
 ' attach fails as it does when no host runs. Each program compiles this file into itself.
 Namespace Global.Microsoft.VisualBasic
     Friend Module HostObjects
         Public Function GetObject(Optional PathName As String = Nothing, Optional [Class] As String = Nothing) As Object
             Dim progId = If([Class], "")
-            Dim m = System.Text.RegularExpressions.Regex.Match(progId, "^(.*)\.\d+$")
+            Dim m = System.Text.RegularExpressions.Regex.Match(progId, "^(.*?)(\.\d+)+$")
             If m.Success Then progId = m.Groups(1).Value
             Dim host = GetType(Global.MGCPCB.Application).Assembly
             For Each t In host.GetTypes()

@@ -607,6 +607,7 @@ ascending_order:
         s = s & vbCrLf & vbCrLf
         
         s = s & "To update the table after making some changes, click the 'Refresh' button."
+        MsgBox(s)
 
     End Sub
 

@@ -26,7 +26,7 @@ Partial Public Class MainForm
         For Each pad In pin.OriginalPadstack.Pads(0)
             For Each geo2 In pad.Geometries
                 If geo2.IsCircle Then
-                    fill_round_pad_with_vias()
+                    fill_round_pad_with_vias(pin)
                     GoTo pad_done
                 End If
             Next
@@ -208,9 +208,8 @@ Partial Public Class MainForm
             Dim space_between_vias_x As Double = (x - (vdia * ncx)) / (ncx - 1)
             Dim space_between_vias_y As Double = (y - (vdia * ncy)) / (ncy - 1)
 
-            ' Upper bounds are inclusive in Visual Basic, so this array holds one row more than
-            ' the ncx by ncy grid, and that last row keeps its empty values.
-            Dim coords(ncx * ncy, 1)
+            ' Upper bounds are inclusive in Visual Basic, so the last row is ncx * ncy - 1.
+            Dim coords(ncx * ncy - 1, 1)
 
             ' The grid is built around 0,0 with the first via centre half a via in from the pad's
             ' left and bottom edges. A single column or row is centred at 0.
@@ -294,6 +293,7 @@ Partial Public Class MainForm
 
 
                     Catch exc As Exception
+                        doc.TransactionEnd(False)
                         Continue For
 
                     End Try
@@ -333,8 +333,6 @@ Partial Public Class MainForm
 
             Next
 
-            app.Gui.ProcessCommand("Undo", True)
-
         End If
 
 pad_done:
@@ -369,16 +367,7 @@ pad_done:
 
     End Sub
 
-    Public Sub fill_round_pad_with_vias()
-        Dim pins As Pins = doc.Pins(EPcbSelectionType.epcbSelectSelected)
-
-        Dim pin As Pin
-
-        ' Only the last selected pin is used.
-        For Each p In pins
-            pin = p
-        Next
-
+    Public Sub fill_round_pad_with_vias(pin As Pin)
 
         Dim xx As Double = pin.PositionX(EPcbUnit.epcbUnitCurrent)
         Dim yy As Double = pin.PositionY(EPcbUnit.epcbUnitCurrent)

@@ -161,15 +161,10 @@ early_outP:
                 mskout.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpOR, mskout)
                 mskout.Oversize(oversize_amount, EMaskEngineOversizeType.emeOversizeTypeRound, EMaskEngineUnit.emeUnitCurrent)
 
-                vertices = Nothing
+                powlist.Clear()
                 For Each shp In mskout.Shapes
-                    vertices = CType(shp.PointsArray(EMaskEngineUnit.emeUnitCurrent), Object(,))
+                    powlist.AddRange(get_via_locs_from_ptary(shp.PointsArray(EMaskEngineUnit.emeUnitCurrent)))
                 Next
-
-                If vertices IsNot Nothing Then
-                    powlist.Clear()
-                    powlist = get_via_locs_from_ptary(vertices)
-                End If
 
 
                 'the component pad areas already have their vias
@@ -203,7 +198,7 @@ early_outP:
 
                             End If
                         Catch ex As Exception
-
+                            doc.TransactionEnd(False)
                         End Try
                     Else
                         Try
@@ -257,15 +252,10 @@ GetNextInstance:
             mskout.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpOR, mskout)
             mskout.Oversize(oversize_amount, EMaskEngineOversizeType.emeOversizeTypeRound, EMaskEngineUnit.emeUnitCurrent)
 
-            vertices = Nothing
-            For Each shp In mskout.Shapes
-                vertices = CType(shp.PointsArray(EMaskEngineUnit.emeUnitCurrent), Object(,))
-            Next
-
             powlist.Clear()
-            If vertices IsNot Nothing Then
-                powlist = get_via_locs_from_ptary(vertices)
-            End If
+            For Each shp In mskout.Shapes
+                powlist.AddRange(get_via_locs_from_ptary(shp.PointsArray(EMaskEngineUnit.emeUnitCurrent)))
+            Next
             net = doc.FindNet(cbo_ground_plane_net.Text)
 
 
@@ -292,7 +282,7 @@ GetNextInstance:
                             doc.TransactionEnd(True)
                         End If
                     Catch ex As Exception
-
+                        doc.TransactionEnd(False)
                     End Try
                 Else
                     Try

@@ -86,6 +86,7 @@ Partial Public Class MainForm
             Dim trace_2 As MGCPCB.Trace = trace_pair.trace_2
             Dim net_1 As MGCPCB.Net = trace_1.Net
             Dim net_2 As MGCPCB.Net = trace_2.Net
+            side = trace_1.Layer
             ' ************ plot net 1.
             traces = net_1.Traces(MGCPCB.EPcbSelectionType.epcbSelectAll)
             ' Growing the merged copper by this much puts the outline where a via centre leaves a
@@ -220,11 +221,10 @@ Partial Public Class MainForm
             mskout.BooleanOp(MASKENGINEAUTOMATIONCONTROLLERLib.EMaskEngineBooleanOp.emeBooleanOpOR, mskout)
             mskout.Oversize(oversize_value, MASKENGINEAUTOMATIONCONTROLLERLib.EMaskEngineOversizeType.emeOversizeTypeRound, MASKENGINEAUTOMATIONCONTROLLERLib.EMaskEngineUnit.emeUnitCurrent)
             ' get the pts, and place vias.
-            For Each shp In mskout.Shapes
-                pts = shp(MASKENGINEAUTOMATIONCONTROLLERLib.EMaskEngineUnit.emeUnitCurrent)
-            Next
             pt_locs.Clear()
-            pt_locs = get_via_locs_from_ptary(pts)
+            For Each shp In mskout.Shapes
+                pt_locs.AddRange(get_via_locs_from_ptary(shp(MASKENGINEAUTOMATIONCONTROLLERLib.EMaskEngineUnit.emeUnitCurrent)))
+            Next
             Dim gnd_net As MGCPCB.Net
             gnd_net = doc.FindNet(cbo_ground_plane_net.Text)
             For pt = 0 To pt_locs.Count - 1
@@ -241,7 +241,7 @@ Partial Public Class MainForm
                                     ValueInUnit:=MGCPCB.EPcbUnit.epcbUnitCurrent)
                         doc.TransactionEnd(True)
                     Catch ex As Exception
-
+                        doc.TransactionEnd(False)
                     End Try
 
                 Else
@@ -257,7 +257,7 @@ Partial Public Class MainForm
                             doc.TransactionEnd(True)
                         End If
                     Catch ex As Exception
-
+                        doc.TransactionEnd(False)
                     End Try
                 End If
             Next

@@ -478,11 +478,11 @@ Partial Public Class MainForm
                 Next
             End If
             pb_status.Value = 0
-            ' These three names are added after the scan, so the list built this way is never
-            ' empty.
-            public_items.via_properties.Add("SHIELDS")
-            public_items.via_properties.Add("RF_TRACES")
-            public_items.via_properties.Add("DIFF_PAIR_TRACES")
+            ' These three names are added after the scan when not found, so the list built this
+            ' way is never empty.
+            For Each name As String In {"SHIELDS", "RF_TRACES", "DIFF_PAIR_TRACES"}
+                If Not public_items.via_properties.Contains(name) Then public_items.via_properties.Add(name)
+            Next
             builder.Length = 0
             For i = 0 To public_items.via_properties.Count - 1
                 builder.AppendLine(public_items.via_properties.Item(i))

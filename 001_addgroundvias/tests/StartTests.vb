@@ -16,8 +16,9 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub Shown_BehindTheChecks_FillsListsAndUnitFromDesign()
-        LoadDesign("sample")
+    Public Sub Shown_BehindTheChecks_FillsListsAndUnitFromDesign_MakesPropertiesFile()
+        Dim props = Path.Combine(Path.GetDirectoryName(LoadDesign("sample")), "Config", "ground_via_properties.txt")
+        File.Delete(props)
         Dim app As New MGCPCB.Application
         SetGlobal(Prog, "Automation_Module", "app", app)
         SetGlobal(Prog, "Automation_Module", "doc", app.ActiveDocument)
@@ -30,6 +31,7 @@ Public Class StartTests
             Assert.Equal({"VIA_0.5_0.25", "VIA_0.6_0.3", "VIA_L1_L2"}, CType(Field(form, "cbo_select_via"), ComboBox).Items.Cast(Of String)().ToArray())
             Assert.Equal({"1 - 4", "1 - 2"}, CType(Field(form, "cbo_via_span"), ComboBox).Items.Cast(Of String)().ToArray())
             Assert.Equal("Current Design Units: mm", CType(Field(form, "lbl_units"), Label).Text)
+            Assert.Equal({"SHIELDS", "RF_TRACES", "DIFF_PAIR_TRACES"}, File.ReadAllLines(props))
         End Using
     End Sub
 End Class

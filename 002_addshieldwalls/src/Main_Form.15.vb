@@ -299,8 +299,8 @@ Partial Public Class Main_Form
         Dim mh_x, mh_y, mh_dia As Double
         Dim sides As Integer
         For Each mh In mhs
-            mh_x = mh.X
-            mh_y = mh.Y
+            mh_x = mh.PositionX
+            mh_y = mh.PositionY
             mh_hs = mh.Holes
             For Each mh_h In mh_hs
                 mh_dia = mh_h.Diameter

@@ -80,11 +80,11 @@ Partial Public Class Main_Form
             ' shield_mode is set here as well, but set_shield_mode() recomputes it from whichever
             ' radio button is checked.
             rb_shields_touch.Checked = True
-            rb_shields_touch.ForeColor = Color.DarkBlue
-            rb_shields_go_through.ForeColor = Color.Black
+            rb_shields_touch.ForeColor = System.Drawing.Color.DarkBlue
+            rb_shields_go_through.ForeColor = System.Drawing.Color.Black
             shield_mode = 0
             rb_top_shield.Checked = True
-            rb_top_shield.ForeColor = Color.DarkBlue
+            rb_top_shield.ForeColor = System.Drawing.Color.DarkBlue
             set_shield_mode()
 
             ' Each pick_distance is about one mil in the design unit: 1 mil = 0.001 in ≈ 0.025 mm
@@ -292,8 +292,8 @@ Partial Public Class Main_Form
                 rb_top_shield.Checked = True
             End If
 
-            rb_shields_touch.ForeColor = Color.DarkBlue
-            rb_shields_go_through.ForeColor = Color.Black
+            rb_shields_touch.ForeColor = System.Drawing.Color.DarkBlue
+            rb_shields_go_through.ForeColor = System.Drawing.Color.Black
 
             txt_wall_thickness_ext.Visible = True
             txt_wall_thickness_ext.Location = New Point(10, top_of_controls)
@@ -404,8 +404,8 @@ Partial Public Class Main_Form
 
             shield_mode = 1
 
-            rb_shields_touch.ForeColor = Color.Black
-            rb_shields_go_through.ForeColor = Color.DarkBlue
+            rb_shields_touch.ForeColor = System.Drawing.Color.Black
+            rb_shields_go_through.ForeColor = System.Drawing.Color.DarkBlue
 
             ' The external thickness box is still positioned while hidden, so it is already in
             ' place when touch mode shows it again.
@@ -520,8 +520,8 @@ Partial Public Class Main_Form
         Dim internal_walls_source As String
 
         If rb_top_shield.Checked Then
-            rb_top_shield.ForeColor = Color.DarkBlue
-            rb_bottom_shield.ForeColor = Color.Black
+            rb_top_shield.ForeColor = System.Drawing.Color.DarkBlue
+            rb_bottom_shield.ForeColor = System.Drawing.Color.Black
             shield_side = 0
 
             '---- strip off "_2" if present 
@@ -544,8 +544,8 @@ Partial Public Class Main_Form
 
         ElseIf rb_bottom_shield.Checked Then
 
-            rb_top_shield.ForeColor = Color.Black
-            rb_bottom_shield.ForeColor = Color.DarkBlue
+            rb_top_shield.ForeColor = System.Drawing.Color.Black
+            rb_bottom_shield.ForeColor = System.Drawing.Color.DarkBlue
             shield_side = 1
 
             '---- append "_2" if not present 

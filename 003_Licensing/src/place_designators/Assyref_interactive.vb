@@ -650,7 +650,7 @@ Public Class assyref_interactive
 
         ' The button stays dark red while texts are gathered and goes back to Gainsboro on both
         ' exits.
-        cmd_hide.BackColor = Color.DarkRed
+        cmd_hide.BackColor = System.Drawing.Color.DarkRed
         Dim components As Components
         Dim comp As Component
         Dim fabtexts As FabricationLayerTexts
@@ -696,7 +696,7 @@ Public Class assyref_interactive
         ' selected.
         If components.Count = 0 Then
             Call hide_selected_refdes_texts()
-            cmd_hide.BackColor = Color.Gainsboro
+            cmd_hide.BackColor = System.Drawing.Color.Gainsboro
             Exit Sub
         End If
         ' The progress bar gets one step per selected part.
@@ -746,7 +746,7 @@ Public Class assyref_interactive
             Dim m_thread As New Thread(AddressOf move_threaded.move)
             m_thread.IsBackground = True
             m_thread.Start()
-            cmd_hide.BackColor = Color.Gainsboro
+            cmd_hide.BackColor = System.Drawing.Color.Gainsboro
             CadAutomation.ActiveDocument.TransactionEnd(True)
         End If
     End Sub

@@ -35,7 +35,7 @@ Namespace place_designators
             Dim str = ""
             str &= vbCrLf
 
-            str = str & "Number Legnth: " & found_silk.NumberLength & vbCrLf
+            str = str & "Number Legnth: " & found_silk.Count & vbCrLf
 
             For Each o In found_silk
                 str &= vbLf

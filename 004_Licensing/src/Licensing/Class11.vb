@@ -214,6 +214,8 @@ Namespace Licensing
         Friend ClockState As Integer = -1
         Friend DayIncremented As Boolean
         Friend SessionIncremented As Boolean
+        ' Ticks of the usage timer, counted up to the idle timeout (LicenseClient.HandleUsageTick).
+        Friend Counter As Integer
 
 
         ' Properties

@@ -187,7 +187,7 @@ Namespace Licensing
             Loop
         End Sub
 
-        Public Property Expiration() As DateTime
+        Public Property ExpiryDate() As DateTime
             Get
                 IsValidated()
                 Return Timestamp
@@ -204,7 +204,7 @@ Namespace Licensing
             End Set
         End Property
 
-        Public ReadOnly Property HasExpiration() As Boolean
+        Public ReadOnly Property TimeLimited() As Boolean
             Get
                 IsValidated()
                 Return (Options And AssemblyNameFlags.ExpirySet) <> 0
@@ -227,8 +227,8 @@ Namespace Licensing
         End Property
 
         Friend Function IsExpired() As Boolean
-            ' Reads through Expiration, so IsValidated runs on every check.
-            Return Expiration < DateTime.Now
+            ' Reads through ExpiryDate, so IsValidated runs on every check.
+            Return ExpiryDate < DateTime.Now
         End Function
 
         Public Property KeyBytes() As Byte()

@@ -263,12 +263,5 @@ Namespace Licensing
             End Get
         End Property
 
-        Public ReadOnly Property CurrentLevel As Short
-            Get
-                IsValidated()
-                Return Level
-            End Get
-        End Property
-
     End Class
 End Namespace

@@ -18,12 +18,12 @@ Partial Friend NotInheritable Class LicenseClient
     ''' exchange, the loop retries against the newer value.
     ''' </summary>
     Public Sub RemoveRequestCompleted(ByVal value As RequestCompletedHandler)
-        Dim current As RequestCompletedHandler = Me._requestCompleted
+        Dim current As RequestCompletedHandler = Me._requestCompletedEvent
         Dim previous As RequestCompletedHandler
         Do
             previous = current
             Dim updated As RequestCompletedHandler = CType([Delegate].Remove(previous, value), RequestCompletedHandler)
-            current = Interlocked.CompareExchange(Me._requestCompleted, updated, previous)
+            current = Interlocked.CompareExchange(Me._requestCompletedEvent, updated, previous)
         Loop While current IsNot previous
     End Sub
 
@@ -32,9 +32,9 @@ Partial Friend NotInheritable Class LicenseClient
     ''' those two are overwritten.
     ''' </summary>
     Public Sub OnRequestSending(ByVal request As HttpWebRequest)
-        If _requestCompleted IsNot Nothing Then
+        If _requestCompletedEvent IsNot Nothing Then
             Dim e As New WebRequestEventArgs(request)
-            _requestCompleted(Me, e)
+            RaiseEvent _requestCompleted(Me, e)
         End If
     End Sub
 
@@ -286,15 +286,15 @@ Partial Friend NotInheritable Class LicenseClient
             End If
         End If
 
-        Payload = Nothing
+        PayloadBytes = Nothing
 
         ' Payload is read only when Delete is set and Sort is not. Its size comes from the key's
         ' token length in bits, for example 1024 bits gives 128 bytes.
         If (Flags And Permissions.Delete) <> 0 AndAlso (Flags And Permissions.Sort) = 0 Then
             Dim kl As Integer = CryptoHelper.GetTokenLength(CryptoKey)
             EnsureAvailable(certData, pos, kl \ 8)
-            Payload = New Byte(kl \ 8 - 1) {}
-            Buffer.BlockCopy(certData, pos, Payload, 0, kl \ 8)
+            PayloadBytes = New Byte(kl \ 8 - 1) {}
+            Buffer.BlockCopy(certData, pos, PayloadBytes, 0, kl \ 8)
             pos += kl \ 8
         End If
 

@@ -135,7 +135,7 @@ Namespace Licensing
             Key = source.Key
             AbsoluteTimeoutValue = source.AbsoluteTimeoutValue
             HardwareId = source.HardwareId
-            Payload = source.Payload
+            PayloadBytes = source.PayloadBytes
             ExpiryTimeoutValue = source.ExpiryTimeoutValue
             RenewTimeoutValue = source.RenewTimeoutValue
             Level = source.Level

@@ -8,25 +8,6 @@ Imports Microsoft.Win32
 Namespace Licensing
 Partial Friend NotInheritable Class LicenseClient
 
-    Friend ActivationKey As String
-    Friend CryptoKey As Byte()
-    Friend Flags As Permissions
-    Friend ActivationState As ActivationState
-    Friend IsInitialized As Boolean
-    Friend Hash As Byte()
-    Friend AlgorithmKind As AlgorithmKind
-    Friend Mode As LicenseStatus
-    Friend IsActivated As Boolean
-    Friend EncryptionMode As ToggleMode
-    Friend Errors As Hashtable
-    Friend ConfigKind As StorageKind
-    Friend CachedFilePath As String
-    Friend CustomerEmail As String
-    Friend CompanyName As String
-    Friend ProductVersion As String
-    Friend StoredLicenseKey As String
-    Friend AdminContact As String
-
     <MethodImpl(MethodImplOptions.PreserveSig)>
     Public Function DeleteActivation() As Boolean
         ' Stays False unless something was removed or truncated. Failures are recorded in
@@ -232,7 +213,7 @@ Partial Friend NotInheritable Class LicenseClient
         Return String.Empty
     End Function
 
-    Public Property LicenseKey() As String
+    Public Property PublicKey() As String
         Get
             Return Me.StoredLicenseKey
         End Get

@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class LicenseClient
     Friend ActivationKey As String
     Friend ServiceUrl As String
     Friend CryptoKey As Byte()
-    Friend Payload As Byte()
+    Friend PayloadBytes As Byte()
     Friend Shared ActiveInstanceCount As Integer
     Friend Flags As Permissions
     Friend Attributes As Scope
@@ -204,7 +204,7 @@ Partial Friend NotInheritable Class LicenseClient
 
         Attributes = Scope.Default
         Options = Reflection.AssemblyNameFlags.None
-        Payload = Nothing
+        PayloadBytes = Nothing
         ChallengeToken = Nothing
         [Alias] = Nothing
         Duration = New TimeSpan
@@ -501,13 +501,6 @@ Partial Friend NotInheritable Class LicenseClient
                 available = 0
             End If
             Return available
-        End Get
-    End Property
-
-    Public ReadOnly Property GracePeriodDays() As Short
-        Get
-            Dim isValid As Boolean = IsValidated()
-            Return GraceDays
         End Get
     End Property
 

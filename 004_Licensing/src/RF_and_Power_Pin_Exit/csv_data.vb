@@ -60,5 +60,17 @@ Public Class Point3D
             _r = value
         End Set
     End Property
+    ''' <summary>
+    ''' The third value under the name the exit outline code gives it: the arc value of the
+    ''' corner (0 for a plain corner), kept in r.
+    ''' </summary>
+    Public Property curve() As Double
+        Get
+            Return _r
+        End Get
+        Set(value As Double)
+            _r = value
+        End Set
+    End Property
 End Class
 End Namespace

@@ -47,9 +47,10 @@ Namespace MGCPCB
             End Get
         End Property
 
-        Public Sub Save()
+        Public Function Save() As Boolean
             D.Save()
-        End Sub
+            Return True
+        End Function
 
         Public Property CurrentUnit As EPcbUnit
             Get
@@ -182,13 +183,13 @@ Namespace MGCPCB
 
         Public ReadOnly Property UserLayerGfxs(Optional s As EPcbSelectionType = EPcbSelectionType.epcbSelectAll, Optional userLayerName As String = "", Optional bInclude As Boolean = False) As UserLayerGfxs
             Get
-                Return New UserLayerGfxs(D.WrapAll(Of UserLayerGfx)({"userlayergfx"}, Function(i) StandIn.Design.SelMatch(i, s) AndAlso (userLayerName = "" OrElse i.Str("userlayer") = userLayerName)))
+                Return New UserLayerGfxs(D.WrapAll(Of UserLayerGfx)({"userlayergfx"}, Function(i) StandIn.Design.SelMatch(i, s) AndAlso (userLayerName = "" OrElse userLayerName = "*" OrElse i.Str("userlayer") = userLayerName)))
             End Get
         End Property
 
         Public ReadOnly Property UserLayerTexts(Optional s As EPcbSelectionType = EPcbSelectionType.epcbSelectAll, Optional userLayerName As String = "", Optional bInclude As Boolean = False) As UserLayerTexts
             Get
-                Return New UserLayerTexts(D.WrapAll(Of UserLayerText)({"userlayertext"}, Function(i) StandIn.Design.SelMatch(i, s) AndAlso (userLayerName = "" OrElse i.Str("userlayer") = userLayerName)))
+                Return New UserLayerTexts(D.WrapAll(Of UserLayerText)({"userlayertext"}, Function(i) StandIn.Design.SelMatch(i, s) AndAlso (userLayerName = "" OrElse userLayerName = "*" OrElse i.Str("userlayer") = userLayerName)))
             End Get
         End Property
 
@@ -253,6 +254,7 @@ Namespace MGCPCB
             {EPcbObjectClassType.epcbObjectClassConductorLayerGfx, {"trace", "area", "obstruct", "contour"}},
             {EPcbObjectClassType.epcbObjectClassUserLayerGfx, {"userlayergfx"}},
             {EPcbObjectClassType.epcbObjectClassFabricationLayerGfx, {"fabgfx"}},
+            {EPcbObjectClassType.epcbObjectClassFabricationLayerText, {"fabtext"}},
             {EPcbObjectClassType.epcbObjectClassComponent, {"component"}}}
 
         ''' <summary>The objects of the class whose extents touch the box.</summary>
@@ -264,6 +266,7 @@ Namespace MGCPCB
             For Each it In D.OfKind(kinds)
                 Dim o = TryCast(StandIn.Design.Wrap(it), PcbObject)
                 If o Is Nothing Then Continue For
+                If TypeOf filter Is LayerObjects AndAlso Not CType(filter, LayerObjects).Admits(it) Then Continue For
                 If StandIn.Geo.BoxesTouch(box, o.Extrema.Box) Then res.Add(o)
             Next
             Return res

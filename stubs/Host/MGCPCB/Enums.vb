@@ -1,7 +1,8 @@
 ' Stands in for the enumerations of the PCB host's automation library (MGCPCB).
 ' Values follow what the project's code assumes: units share their numbers with
 ' MASKENGINEAUTOMATIONCONTROLLERLib.EMaskEngineUnit (the code assigns one to the other), sides are
-' 1 (top) and 512 (bottom). Other numbers are the stand-in's own. Add members as callers need them.
+' 1 (top) and 512 (bottom), fabrication types 1 assembly and 2 silkscreen (003 uses its text types 1
+' and 2 as these). Other numbers are the stand-in's own. Add members as callers need them.
 Namespace MGCPCB
     Public Enum EPcbUnit
         epcbUnitCurrent = 0
@@ -80,10 +81,10 @@ Namespace MGCPCB
     End Enum
     Public Enum EPcbFabricationType
         epcbFabAll = 0
-        epcbFabSilkscreen = 1
-        epcbFabSoldermask = 2
-        epcbFabSolderPaste = 3
-        epcbFabAssembly = 4
+        epcbFabAssembly = 1
+        epcbFabSilkscreen = 2
+        epcbFabSoldermask = 3
+        epcbFabSolderPaste = 4
         epcbFabDrillDrawing = 5
     End Enum
 End Namespace

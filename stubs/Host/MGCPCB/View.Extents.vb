@@ -8,5 +8,11 @@ Namespace MGCPCB
             Dim d = StandIn.Design.Current
             Extents = {d.FromUser(x1, eUnit), d.FromUser(y1, eUnit), d.FromUser(x2, eUnit), d.FromUser(y2, eUnit)}
         End Sub
+
+        ''' <summary>Zooms to the board outline's box.</summary>
+        Public Sub SetExtentsToBoard()
+            Dim b = StandIn.Design.Current.OfKind("boardoutline").Select(Function(i) i.Bounds()).FirstOrDefault()
+            If b IsNot Nothing Then Extents = b
+        End Sub
     End Class
 End Namespace

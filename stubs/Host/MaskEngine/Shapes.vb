@@ -51,7 +51,7 @@ Namespace MASKENGINEAUTOMATIONCONTROLLERLib
             Next
         End Sub
 
-        Public Sub AddByShape(shp As Shape)
+        Public Sub AddByShape(shp As Shape, Optional b As Boolean = True)
             List.Add(New Shape(Owner, New Path64(shp.Path)))
         End Sub
 

@@ -49,10 +49,11 @@ Namespace StandIn
             End Set
         End Property
 
-        ''' <summary>True when a design is loaded or PCB_DESIGN names one.</summary>
+        ''' <summary>True when PCB_DESIGN names a design (DESIGN.md): without it attaching fails, while
+        ''' objects already got from a loaded design keep working on it.</summary>
         Public Shared ReadOnly Property IsRunning As Boolean
             Get
-                Return _current IsNot Nothing OrElse Not String.IsNullOrEmpty(Environment.GetEnvironmentVariable("PCB_DESIGN"))
+                Return Not String.IsNullOrEmpty(Environment.GetEnvironmentVariable("PCB_DESIGN"))
             End Get
         End Property
 

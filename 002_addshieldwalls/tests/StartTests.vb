@@ -1,0 +1,34 @@
+Imports System.IO
+Imports Xunit
+
+Public Class StartTests
+    Private Shared ReadOnly Prog As Reflection.Assembly = GetType(add_shield_walls.Main_Form).Assembly
+
+    <Fact>
+    Public Sub Start_WithoutLicenceFile_Refuses()
+        Dim home = Path.Combine(Path.GetTempPath(), "nolicence_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(home)
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", home)
+        Using form As New add_shield_walls.Main_Form, w As New ModalWatcher
+            Assert.False(form.get_license())
+            Assert.Contains("No license code has been applied", w.AllText)
+        End Using
+    End Sub
+
+    ''' <summary>Job 1: the Shown set-up and the poll timer's first tick.</summary>
+    <Fact>
+    Public Sub Shown_BehindTheChecks_ReadsSetupFileAndFillsNetAndUserLayerLists()
+        Using w As New ModalWatcher, form = ShieldWalls.Start()
+            Run(form, "t1_Tick", form, EventArgs.Empty)
+            Assert.Equal("", w.AllText)
+            ' 20 mils in the setup file, in the design's mm.
+            Assert.Equal("0.508", Field(form, "txt_wall_thickness").Text)
+            Assert.Contains("VCC", form.nets_list)
+            ' RF_WALLS_CLEAR_2 is not in the design: the set-up makes it.
+            Assert.Contains("RF_WALLS_CLEAR_2", form.uls_list)
+            Assert.NotNull(StandIn.Design.Current.Find("userlayer", "RF_WALLS_CLEAR_2"))
+            Assert.Equal("GND", Field(form, "cbo_select_chassis_net").Text)
+            Assert.Equal("RF_WALLS_INTERNAL", Field(form, "cbo_internal_walls_source").Text)
+        End Using
+    End Sub
+End Class

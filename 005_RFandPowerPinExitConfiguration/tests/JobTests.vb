@@ -1,0 +1,87 @@
+Public Class JobTests
+    Private Shared Function Chk(form As Form, name As String) As CheckBox
+        Return CType(Box(form, name), CheckBox)
+    End Function
+
+    <Fact>
+    Public Sub Settings_AreSavedByEveryBox_ANonNumberClearsItsBoxAndSavesNothing()
+        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+            Dim settings = StartBehind(form)
+            CType(Box(form, "rb_set_distance_mode_1"), RadioButton).Checked = True
+            Box(form, "txt_set_distance").Text = "3"
+            Dim saved = File.ReadAllText(settings)
+            Assert.Equal({"mode" & vbTab & "1" & vbTab & "'set distance", "3"}, File.ReadAllLines(settings).Take(2).ToArray())
+            Box(form, "txt_extension").Text = "abc"
+            Assert.Equal("", Box(form, "txt_extension").Text)
+            Box(form, "txt_extension").Text = "-1"
+            Assert.Equal("", Box(form, "txt_extension").Text)
+            Assert.Equal(saved, File.ReadAllText(settings))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CreateShape_ReadsTheSavedSettingsForTheShape()
+        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+            StartBehind(form)
+            Chk(form, "chk_width_override").Checked = True
+            Box(form, "txt_width_override").Text = "0.5"
+            Run(form, "Cmd_compute_radius_Click", form, EventArgs.Empty)
+            Assert.Equal(22.0, GetGlobal(Prog, "Automation_Module", "set_angle"))
+            Assert.Equal(True, GetGlobal(Prog, "Automation_Module", "width_override"))
+            Assert.Equal(0.5, GetGlobal(Prog, "Automation_Module", "trace_width"))
+            Assert.NotNull(MGCPCB.Gui.ActiveCommand)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Pick_WithABendOver90Degrees_DrawsTheXInsteadOfTheShape()
+        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+            StartBehind(form)
+            Box(form, "txt_bend_angle").Text = "120"
+            Run(form, "Cmd_compute_radius_Click", form, EventArgs.Empty)
+            MGCPCB.Gui.MouseClick(24, 3.4)
+            MGCPCB.Gui.MouseMove(30, 1)
+            Dim gfx = CType(GetGlobal(Prog, "Automation_Module", "doc"), MGCPCB.Document).ActiveView.MotionGfx
+            Assert.Equal({1, 1}, gfx.Skip(gfx.Count - 2).Select(Function(g) UBound(CType(g.Value, Array), 2)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DrawOn2ndClick_KeepOnTop_Exit()
+        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+            StartBehind(form)
+            Dim h = form.Handle ' Close raises FormClosing only on a form with a window
+            Chk(form, "chk_draw_on_2nd_click").Checked = True
+            Assert.Equal(True, GetGlobal(Prog, "Automation_Module", "draw_shape"))
+            Chk(form, "chk_keep_on_top").Checked = True
+            Assert.True(form.TopMost)
+            Run(form, "cmd_exit_Click", form, EventArgs.Empty)
+            Assert.Null(GetGlobal(Prog, "Automation_Module", "doc"))
+            Assert.Null(GetGlobal(Prog, "Automation_Module", "mskeng"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Pick_DrawsTheExitShapeOnThePinsNetAndWritesBackTheBend()
+        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+            StartBehind(form)
+            Dim h = form.Handle ' the second click writes back through Invoke, which needs it
+            Chk(form, "chk_draw_on_2nd_click").Checked = True
+            Run(form, "Cmd_compute_radius_Click", form, EventArgs.Empty)
+            Assert.Equal("CLICK ON THE PIN YOU WANT THE PIN EXIT SHAPE TO START FROM", MGCPCB.Gui.StatusBar(MGCPCB.EPcbStatusField.epcbStatusFieldPrompt))
+            ' Q1 pin 2 (net RF1, net class width 1 mm); the move snaps to the board-wide area's edge
+            ' midpoint (30, 1), 6 mm along and 2.4 mm to the right of the pin.
+            MGCPCB.Gui.MouseClick(24, 3.4)
+            MGCPCB.Gui.MouseMove(30, 1)
+            MGCPCB.Gui.MouseClick(30, 1)
+            Assert.Equal("", w.AllText)
+            Assert.Null(MGCPCB.Gui.ActiveCommand)
+            Dim area = StandIn.Design.Current.OfKind("area").Last()
+            Assert.Equal("RF1", area.Net)
+            Assert.Equal(1, area.Layer)
+            Assert.Equal("6.65", Box(form, "txt_bend_radius").Text)
+            Assert.Equal("0.64", Box(form, "txt_extension").Text)
+            Assert.Equal("0", Box(form, "txt_base_extension").Text)
+        End Using
+    End Sub
+End Class
