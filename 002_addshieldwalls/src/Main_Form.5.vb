@@ -201,7 +201,7 @@ Partial Public Class Main_Form
                     For Each m In mcutout.Shapes
                         If m.Solid = True Then
                             objs = m.Points( EMaskEngineUnit.emeUnitCurrent )
-                            n_pts = UBound( objs, 2 )
+                            n_pts = UBound( objs, 2 ) + 1
                             G3 = doc.PutFabricationLayerGfx( EPcbFabricationType.epcbFabSoldermask, EPcbSide.epcbSideTop, _
                                  0, n_pts, objs, True, Nothing, EPcbUnit.epcbUnitCurrent )
                             G4 = doc.PutFabricationLayerGfx( EPcbFabricationType.epcbFabSoldermask, EPcbSide.epcbSideBottom, _

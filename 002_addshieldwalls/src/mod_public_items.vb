@@ -621,7 +621,7 @@ Public Module mod_public_items
                         geos = pad.Geometries           '' collect all geometries and coordinates for that pad
                         For Each geo In geos
                             gary = geo.ArrayData(EPcbUnit.epcbUnitCurrent)
-                            num_pts = UBound(gary, 2) - 1
+                            num_pts = UBound(gary, 2) + 1
 
                             ' The temp mask is emptied for each geometry, so each pad shape is
                             ' oversized on its own before being added.

@@ -5,7 +5,7 @@ Public Module ShieldWalls
     Public ReadOnly Prog As Reflection.Assembly = GetType(add_shield_walls.Main_Form).Assembly
 
     ''' <summary>Loads the sample design, sets app and doc as a connect would, then runs the form's Shown
-    ''' set-up (with the setup file beside the running program, as it ships). Call it with a
+    ''' set-up and the poll timer's first tick (with the setup file beside the running program, as it ships). Call it with a
     ''' ModalWatcher alive, as its messages would wait for an answer.</summary>
     Public Function Start() As add_shield_walls.Main_Form
         LoadDesign("sample")
@@ -30,6 +30,8 @@ Public Module ShieldWalls
         Dim form As New add_shield_walls.Main_Form
         Try
             Run(form, "Main_Form_Shown", form, EventArgs.Empty)
+            ' The poll timer's first tick fills the boxes from the lists.
+            Run(form, "t1_Tick", form, EventArgs.Empty)
         Finally
             If made Then Directory.Delete(setupDir, True)
         End Try

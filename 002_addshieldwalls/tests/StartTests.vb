@@ -19,7 +19,6 @@ Public Class StartTests
     <Fact>
     Public Sub Shown_BehindTheChecks_ReadsSetupFileAndFillsNetAndUserLayerLists()
         Using w As New ModalWatcher, form = ShieldWalls.Start()
-            Run(form, "t1_Tick", form, EventArgs.Empty)
             Assert.Equal("", w.AllText)
             ' 20 mils in the setup file, in the design's mm.
             Assert.Equal("0.508", Field(form, "txt_wall_thickness").Text)

@@ -17,11 +17,18 @@ Public Class StartTests
     <Fact>
     Public Sub LicenseClient_WithACodeThatIsNoLicence_IsNotValid()
         Dim clientType = Prog.GetType("Licensing.LicenseClient")
-        ' A public key whose bytes 1-2 give a 64-bit signature: the code is then read as Base32.
+        ' A public key whose bytes 1-2 give a 64-bit signature: a code is then read as Base32.
         Dim publicKey = Convert.ToBase64String(New Byte() {1, 32, 0, 7, 11, 13, 17, 19, 23, 29, 31, 37, 41})
-        Dim client As Object = Activator.CreateInstance(clientType, "ABCD-EFGH-IJKL-MNOP", publicKey)
-        Dim status As Object = client.Status
-        Assert.NotEqual(0, CInt(status))
-        Assert.Equal("KeyInvalid, ValidationError", status.ToString())
+        Dim client As Object = Activator.CreateInstance(clientType, publicKey)
+        ' The LicenseKey setter's serial check strips separators read from the hidden table, and
+        ' an empty separator throws, so the code is put where that setter keeps it.
+        clientType.GetField("ActivationKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(client, "ABCD-EFGH-IJKL-MNOP")
+        Dim status As Object = client.CheckStatus()
+        Dim statusType = status.GetType()
+        ' Valid is 0; the code is refused as an invalid key, with the reason kept in Errors.
+        Dim expected = CInt([Enum].Parse(statusType, "KeyInvalid")) Or CInt([Enum].Parse(statusType, "ValidationError"))
+        Assert.Equal(expected, CInt(status))
+        Assert.Equal(expected, CInt(client.Status))
+        Assert.NotNull(client.GetErrorFor([Enum].Parse(statusType, "ValidationError")))
     End Sub
 End Class

@@ -13,7 +13,7 @@ Namespace MGCPCB
         Friend Circle As Double()
 
         Public Sub New(d As StandIn.Design, pts As List(Of Double()), Optional width As Double = 0, Optional cuts As List(Of List(Of Double())) = Nothing, Optional owner As StandIn.Item = Nothing, Optional circle As Double() = Nothing)
-            Me.D = d : Me.Pts = pts : Me.Width = width : Me.Cuts = If(cuts, New List(Of List(Of Double()))) : Me.Owner = owner : Me.Circle = circle
+            Me.D = d : Me.Pts = pts : Me.Width = width : Me.Cuts = If(cuts, New List(Of List(Of Double()))) : Me.Owner = owner : Me.Circle = If(circle, ArcCircle(pts))
         End Sub
 
         Public Property PointsArray(Optional ByVal eUnit As EPcbUnit = EPcbUnit.epcbUnitCurrent) As Object Implements IMGCPCBGeometry.PointsArray

@@ -12,14 +12,10 @@ Namespace MGCPCB
             Return New Color With {.Red = nRed, .Green = nGreen, .Blue = nBlue}
         End Function
 
-        ''' <summary>A closed points array (3 rows) of a circle of radius r around x, y.</summary>
+        ''' <summary>The points array (3 rows) of a circle of radius r around x, y, as one full arc:
+        ''' start, centre (radius in row 2), end = start (the form the code reads a circle's centre from).</summary>
         Public Function CreateCircleXYR(x As Double, y As Double, r As Double) As Object(,)
-            Dim pts = StandIn.Geo.CirclePoints(x, y, r)
-            Dim a(2, pts.Count - 1) As Object
-            For i = 0 To pts.Count - 1
-                a(0, i) = pts(i)(0) : a(1, i) = pts(i)(1) : a(2, i) = 0.0
-            Next
-            Return a
+            Return New Object(,) {{x + r, x, x + r}, {y, y, y}, {0.0, -r, 0.0}}
         End Function
     End Class
 End Namespace

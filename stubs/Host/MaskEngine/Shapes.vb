@@ -19,6 +19,10 @@ Namespace MASKENGINEAUTOMATIONCONTROLLERLib
             Dim s = Owner.Engine.Scale(eUnit)
             Dim p As New Path64()
             For i = 0 To n - 1
+                If i > 0 AndAlso i < n - 1 AndAlso a.GetUpperBound(0) >= 2 AndAlso CDbl(a.GetValue(2, i)) <> 0 Then
+                    AddArc(p, a, i, s)
+                    Continue For
+                End If
                 Dim pt As New Point64(CLng(CDbl(a.GetValue(0, i)) * s), CLng(CDbl(a.GetValue(1, i)) * s))
                 If p.Count = 0 OrElse p(p.Count - 1).X <> pt.X OrElse p(p.Count - 1).Y <> pt.Y Then p.Add(pt)
             Next
