@@ -12,7 +12,7 @@ for proj in $(dotnet sln All.sln list | tr '\\' '/' | grep -E '/tests/[^/]*\.Tes
     name=$(basename "$proj" .vbproj)
     dll=$(find "$(dirname "$proj")/bin" -name "$name.dll" | head -n 1)
     if [ -z "$dll" ]; then echo "missing $name.dll"; fail=1; continue; fi
-    (cd "$(dirname "$dll")" && MONO_IOMAP=all xvfb-run -a mono "$runner" "$name.dll" -parallel none -noshadow) | tee -a "$log"
+    (cd "$(dirname "$dll")" && MONO_IOMAP=all timeout 900 xvfb-run -a mono "$runner" "$name.dll" -parallel none -noshadow) | tee -a "$log"
     [ "${PIPESTATUS[0]}" = 0 ] || fail=1
 done
 # One closing line for the whole run: "N passed, N failed".

@@ -403,7 +403,7 @@ Partial Public Class Main_Form
         ' Circles that do not meet make r1² - x² negative, so Sqrt gives NaN and those points are
         ' dropped.
         If (pt0.x.ToString = "NaN") Or (pt0.y.ToString = "NaN") Then pt0_on_arcs = False
-        If (pt1.x.ToString = "Nan") Or (pt1.y.ToString = "NaN") Then pt1_on_arcs = False
+        If (pt1.x.ToString = "NaN") Or (pt1.y.ToString = "NaN") Then pt1_on_arcs = False
 
         If (Not pt0_on_arcs) And (Not pt1_on_arcs) Then Return Nothing
 

@@ -391,9 +391,9 @@ next_iteration:
         For i = 0 To board_outline_info.Count - 1
             ' Each line needs at least three tab-separated fields.
             pts = Split(board_outline_info(i), vbTab)
-            board_outline_points(0, i) = pts(0)
-            board_outline_points(1, i) = pts(1)
-            board_outline_points(2, i) = pts(2)
+            board_outline_points(0, i) = CDbl(pts(0))
+            board_outline_points(1, i) = CDbl(pts(1))
+            board_outline_points(2, i) = CDbl(pts(2))
         Next i
 
         ' write the points to the board outline

@@ -84,8 +84,9 @@ Public Class frm_get_hole_name
                     t1 = New Thread(AddressOf Me.add_inside_contours)
             End Select
 
-            ' The contour work runs on its own thread while this form closes. add_edge_contours
-            ' sets mils itself rather than relying on the unit here.
+            ' The contour work runs on its own thread while this form closes, in the original
+            ' unit. add_edge_contours sets mils itself rather than relying on the unit here.
+            doc.CurrentUnit = old_unit
             t1.Start()
         End If
 

@@ -19,6 +19,9 @@ Public Module ShieldWalls
         Directory.CreateDirectory(Path.Combine(home, "ObroRix"))
         File.WriteAllText(Path.Combine(home, "ObroRix", "Selected_Version.txt"), "id" & vbTab & "1" & vbLf & "mglaunch_path" & vbTab & "/bin/true" & vbLf)
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", home)
+        ' File dialogs open on the desktop folder, which must exist.
+        File.WriteAllText(Path.Combine(home, "user-dirs.dirs"), "XDG_DESKTOP_DIR=""" & home & """" & vbLf)
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", home)
         ' setup() reads setup_files\add_shield_walls_setup.txt beside the running program
         ' (Application.StartupPath, here the test runner's folder).
         Dim setupDir = Path.Combine(Application.StartupPath, "setup_files")

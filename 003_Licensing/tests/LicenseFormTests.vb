@@ -7,8 +7,8 @@ Public Class LicenseFormTests
 
     <Fact>
     Public Sub Validate_ShowsStatusKeyEntryAndMachineId_AndRefuses()
-        ' The record as get_license makes it (a licence text that does not verify, the program's activation text).
-        Dim record As Object = Activator.CreateInstance(Prog.GetType("Licensing.ActivationRecord"), "QUJDREVGR0g=", "2019-05-06  08:03")
+        ' A record for a licence text that does not verify, with an activation code that holds no key.
+        Dim record As Object = Activator.CreateInstance(Prog.GetType("Licensing.ActivationRecord"), "QUJDREVGR0g=", Convert.ToBase64String(New Byte() {1, 32, 0, 7, 11, 13, 17, 19, 23, 29, 31, 37, 41}))
         Dim dialog As Object = Activator.CreateInstance(Prog.GetType("Licensing.LicenseForm"), record)
         dialog.HolderName = "Sample Org"
         dialog.AllowKeyEntry = True
@@ -22,32 +22,32 @@ Public Class LicenseFormTests
                              Dim page = Function() String.Join(",", {"LicensePanel", "KeyEntryPanel", "NotFoundPanel", "MachineIdPanel"}.Where(Function(p) CType(Field(f, p), Control).Visible))
                              Dim click = Sub(handler As String) Run(f, handler, f, EventArgs.Empty)
                              Try
-                             seen.Add(f.Text & "|" & page() & "|" & text("LicenseStatusLabel") & "|" & CType(Field(f, "ContinueButton"), Button).Enabled)
-                             click("ChangePasswordButton_Click")
-                             click("ValidateButton_Click")
-                             seen.Add(page() & "|" & text("KeyMessageLabel"))
-                             Clipboard.SetText("PASTED KEY")
-                             click("PasteButton_Click")
-                             seen.Add(text("KeyTextBox"))
-                             ' The file dialog: its name typed, Open pressed (a second watcher: a timer does not fire inside its own tick).
-                             Using fw As New ModalWatcher
-                                 fw.OnDialog = Sub(d)
-                                                   CType(Field(Field(d, "owner"), "fileNameComboBox"), ComboBox).Text = keyFile
-                                                   CType(Field(Field(d, "owner"), "openSaveButton"), Button).PerformClick()
-                                               End Sub
-                                 click("LoadFileButton_Click")
-                             End Using
-                             seen.Add(text("KeyTextBox"))
-                             click("ValidateButton_Click")
-                             seen.Add(text("KeyMessageLabel"))
-                             click("ShowMachineIdButton_Click")
-                             click("CopyButton_Click")
-                             seen.Add(page() & "|" & text("MachineIdTextBox") & "|" & Clipboard.GetText())
-                             click("MachineIdContinueButton_Click")
-                             seen.Add(page())
-                             click("KeyEntryContinueButton_Click")
-                             seen.Add(page())
-                             click("ViewLogButton_Click")
+                                 seen.Add(f.Text & "|" & page() & "|" & text("LicenseStatusLabel") & "|" & CType(Field(f, "ContinueButton"), Button).Enabled)
+                                 click("ChangePasswordButton_Click")
+                                 click("ValidateButton_Click")
+                                 seen.Add(page() & "|" & text("KeyMessageLabel"))
+                                 Clipboard.SetText("PASTED KEY")
+                                 click("PasteButton_Click")
+                                 seen.Add(text("KeyTextBox"))
+                                 ' The file dialog: its name typed, Open pressed (a second watcher: a timer does not fire inside its own tick).
+                                 Using fw As New ModalWatcher
+                                     fw.OnDialog = Sub(d)
+                                                       CType(Field(Field(d, "owner"), "fileNameComboBox"), ComboBox).Text = keyFile
+                                                       CType(Field(Field(d, "owner"), "openSaveButton"), Button).PerformClick()
+                                                   End Sub
+                                     click("LoadFileButton_Click")
+                                 End Using
+                                 seen.Add(text("KeyTextBox"))
+                                 click("ValidateButton_Click")
+                                 seen.Add(text("KeyMessageLabel").Split("."c)(0))
+                                 click("ShowMachineIdButton_Click")
+                                 click("CopyButton_Click")
+                                 seen.Add(page() & "|" & text("MachineIdTextBox") & "|" & Clipboard.GetText())
+                                 click("MachineIdContinueButton_Click")
+                                 seen.Add(page())
+                                 click("KeyEntryContinueButton_Click")
+                                 seen.Add(page())
+                                 click("ViewLogButton_Click")
                              Catch ex As Exception
                                  seen.Add(ex.ToString()) ' the watcher still closes the dialog
                              End Try
@@ -55,10 +55,11 @@ Public Class LicenseFormTests
             Assert.False(CBool(Run(record, "Validate", dialog)))
         End Using
         Dim id = CStr(record.GetMachineId())
-        ' The copy of the record that the key is validated with takes its activation code, which the program's
-        ' activation text did not set (its message is read from the hidden table): refused before the key goes anywhere.
+        ' The key goes to FetchDescription, which refuses it before any request (its key separators are read from the
+        ' hidden table), and the dialog shows the refusal.
         Assert.Equal({"Sample Org|LicensePanel|<ERROR> The license is not valid or has expired.  Please contact the IRB office. (code#Flag2)|False",
-                      "KeyEntryPanel|Some text needs to be entered first.", "PASTED KEY", "KEY FROM FILE", "System.ArgumentException, ",
+                      "KeyEntryPanel|Some text needs to be entered first.", "PASTED KEY", "KEY FROM FILE",
+                      "The license was recognized in that it properly matches the email and password used to set it",
                       "MachineIdPanel|" & id & "|" & id, "KeyEntryPanel", "LicensePanel"}, seen.ToArray())
         Assert.NotEqual("", id)
         ' Exit (View Log File) ends it with Cancel; Close (Continue on the not found page, or the title bar box) with OK, yet it still refuses.

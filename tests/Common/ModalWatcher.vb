@@ -19,6 +19,8 @@ Public Class ModalWatcher
     Private ReadOnly known As New HashSet(Of Form)
 
     Public Sub New()
+        ' Mono's file dialog opens in the desktop folder and refuses every file while that folder is missing.
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         For Each f As Form In Application.OpenForms
             known.Add(f)
         Next

@@ -193,15 +193,16 @@ Public Class assyref_interactive
         newy = (maxy + miny) / 2
         string_w = (maxx - minx) / 2
         string_h = (maxy - miny) / 2
-        Dim n_str_w As Double = TextRect.x / 2
-        Dim n_str_h As Double = TextRect.y / 2
+        Dim n_str_w As Double = TextRect.x
+        Dim n_str_h As Double = TextRect.y
         'move the text
 
         Select Case txt_location
             ' txt_location is 0 centre, 1 below, 2 above, 3 right and 4 left. Each offset is half
             ' the part extents plus half the text rectangle, so the text edge meets the part edge.
-            ' Example: part Y 0..40 and text rectangle Y span 20 give newy 20, string_h 20 and
-            ' n_str_h 10. Below is then 20-20-10 = -10, so the text spans -20..0.
+            ' TextRect.x and .y are already half-spans (resize_rct). Example: part Y 0..40 and a
+            ' text rectangle Y span 20 give newy 20, string_h 20 and n_str_h 10. Below is then
+            ' 20-20-10 = -10, so the text spans -20..0.
             Case 0
                 curr_x = newx
                 curr_y = newy

@@ -21,10 +21,10 @@ Partial Public Class Main_Form
             ps = flt.Properties
             Dim p As MGCPCB.property
             For Each p In ps
-                ' Deleting the VeribestLock property is what unlocks the text. The loop then exits
-                ' right after the delete, so it never steps on through a property collection it
-                ' has just changed.
-                If p.Name = "VeribestLock" Then
+                ' Deleting the LOCKED property (what lock_selected puts) is what unlocks the text.
+                ' The loop then exits right after the delete, so it never steps on through a
+                ' property collection it has just changed.
+                If p.Name = "LOCKED" Then
                     p.Delete()
                     Exit For
                 End If

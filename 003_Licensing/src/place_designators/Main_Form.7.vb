@@ -611,6 +611,7 @@ getout0:
         'scan from xctr to left and right
 
         scan_step = Int((w + dist_past_part_edge) / scan_steps)
+        If scan_step = 0 Then scan_step = 1
         ' i is an Integer, so candidate x positions are whole units.
         For i = (xctr) To minx_offset - dist_past_part_edge Step -scan_step
             TextRect.CenterX = i

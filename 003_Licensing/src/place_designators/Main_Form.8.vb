@@ -66,6 +66,7 @@ Partial Public Class Main_Form
         'code to examine new location
         '=================================
         scan_step = Int((halfx + dist_past_part_edge) / 5)
+        If scan_step = 0 Then scan_step = 1
 
 
         ' The Integer loop variable rounds ctrx to the nearest whole unit, so the scan runs on a
@@ -147,6 +148,7 @@ Partial Public Class Main_Form
         'code to examine new location
         '=================================
         scan_step = Int((halfy + dist_past_part_edge) / 5)
+        If scan_step = 0 Then scan_step = 1
 
 
         ' Upward first and then downward, so spots above centre are preferred. Every spot is
@@ -227,6 +229,7 @@ Partial Public Class Main_Form
         'code to examine new location
         '=================================
         scan_step = Int((halfy + dist_past_part_edge) / 5)
+        If scan_step = 0 Then scan_step = 1
 
 
         For y As Integer = ctry To pmaxy + dist_past_part_edge Step scan_step
@@ -295,6 +298,7 @@ Partial Public Class Main_Form
         'code to examine new location
         '=================================
         scan_step = Int(max_cross_dist / 5)
+        If scan_step = 0 Then scan_step = 1
 
         '0 deg
         For x As Integer = nx To Math.Round(nx) + max_cross_dist Step scan_step
@@ -345,6 +349,7 @@ Partial Public Class Main_Form
         ctrx = (minx + maxx) / 2
 
         scan_step = Int(max_cross_dist / 5)
+        If scan_step = 0 Then scan_step = 1
         '==============
 
         ' y = ind var, ctry control var, last term = step

@@ -240,8 +240,9 @@ end_of_item:
 
             Dim values As System.Text.StringBuilder
             values = New System.Text.StringBuilder
-            ' The first line records txt_type, followed by one label per line.
-            values = values.AppendLine("Slient Orientation -" & txt_type)
+            ' The first line records txt_type after a comma (load_error_list splits on it),
+            ' followed by one label per line.
+            values = values.AppendLine("Slient Orientation," & txt_type)
 
             For Each layer_text As ListViewItem In lst_need_to_fix.Items
                 values = values.AppendLine(layer_text.Text)

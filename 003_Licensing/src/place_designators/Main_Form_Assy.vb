@@ -367,6 +367,7 @@ apply_placement:
         center_ht = Round((maxx + minx) / 2)
         r = maxx + gap
         scan_step = Int((r - center_ht) / 5)
+        If scan_step = 0 Then scan_step = 1
         h = Round((maxy + miny) / 2)
         For i = CInt(center_ht) To CInt(r) Step scan_step
             TextRect.CenterX = i
@@ -416,6 +417,7 @@ apply_placement:
         h = Round((maxy + miny) / 2)
         r = maxy + gap
         scan_step = Int((r - h) / 5)
+        If scan_step = 0 Then scan_step = 1
 
         For i = CInt(h) To CInt(r) Step scan_step
             TextRect.CenterX = center_ht
@@ -532,6 +534,7 @@ apply_placement:
         ' Extends the scan dist_past_part_edge beyond each side of the outline, in fifths. It
         ' covers the center-to-left half first, then center to right.
         scan_step = Int((half_width + dist_past_part_edge) / 5)
+        If scan_step = 0 Then scan_step = 1
         For i = CInt(center_x) To CInt(center_left - dist_past_part_edge) Step -scan_step
             TextRect.CenterX = i
             TextRect.CenterY = y
@@ -575,6 +578,7 @@ apply_placement:
         End If
 
         scan_step = Int((half_width + dist_past_part_edge) / 5)
+        If scan_step = 0 Then scan_step = 1
         For i = CInt(center_x) To CInt(center_left - dist_past_part_edge) Step -scan_step
             TextRect.CenterX = i
             TextRect.CenterY = y
@@ -619,6 +623,7 @@ apply_placement:
         End If
 
         scan_step = Int((half_height + dist_past_part_edge) / 5)
+        If scan_step = 0 Then scan_step = 1
         ' The left-side scan moves upward from center first, then downward.
         For i = CInt(center_y) To CInt(center_top + dist_past_part_edge) Step scan_step
             TextRect.CenterX = x

@@ -227,7 +227,6 @@ Public Module Module_Public_Items
         view = CadAutomation.ActiveDocument.ActiveView
         Display = view.DisplayControl
 
-        need_to_fix.Clear()
         SortedComponents.Clear()
         alist.Clear()
 

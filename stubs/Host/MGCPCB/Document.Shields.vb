@@ -34,6 +34,8 @@ Namespace MGCPCB
 
         ''' <summary>The one object of a kind (board outline, route border) is replaced by a new one.</summary>
         Private Function PutOutline(kind As String, count As Integer, points As Object, width As Double, eUnit As EPcbUnit) As StandIn.Item
+            ' The points array holds numbers; an array of texts is refused.
+            If CType(points, Array).Cast(Of Object)().Any(Function(v) TypeOf v Is String) Then Throw New Runtime.InteropServices.COMException("Invalid points array.", &H80070057)
             For Each old In D.OfKind(kind).ToList()
                 D.Remove(old)
             Next

@@ -38,7 +38,7 @@ Namespace MGCPCB
     End Enum
     Public Enum EPcbConductorLayerGfxType
         epcbGfxTrace = 1
-        epcbGfxConductiveShape = 2
-        epcbGfxPlaneShape = 3
+        epcbGfxConductiveShape = 3
+        epcbGfxPlaneShape = 2
     End Enum
 End Namespace

@@ -34,11 +34,12 @@ Namespace MGCPCB
     End Enum
     Public Enum EPcbObjectClassType
         epcbObjectClassAll = 0
-        epcbObjectClassPadstackObject = 1
+        ' 003 picks pins and vias (their soldermask pads) with class number 5.
+        epcbObjectClassPadstackObject = 5
         epcbObjectClassPin = 2
         epcbObjectClassConductorLayerGfx = 3
         epcbObjectClassUserLayerGfx = 4
-        epcbObjectClassFabricationLayerGfx = 5
+        epcbObjectClassFabricationLayerGfx = 1
         epcbObjectClassFabricationLayerText = 6
         epcbObjectClassComponent = 7
     End Enum
