@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-
 ''' <summary>One test per job of add_ground_vias, each begun behind the licence checks on a copy of the sample design.</summary>
 Public Class JobTests
     Private Shared ReadOnly Prog As Reflection.Assembly = GetType(add_ground_vias.MainForm).Assembly

@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-
 ''' <summary>One test per job of add_shield_walls, each started behind the licence checks on the sample design.</summary>
 Public Class JobTests
     Private Shared ReadOnly Prog As Reflection.Assembly = ShieldWalls.Prog

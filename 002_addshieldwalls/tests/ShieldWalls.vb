@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>Starts add_shield_walls behind its licence checks on a copy of the sample design.</summary>
 Public Module ShieldWalls
     Public ReadOnly Prog As Reflection.Assembly = GetType(add_shield_walls.Main_Form).Assembly

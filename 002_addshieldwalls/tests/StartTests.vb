@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-
 Public Class StartTests
     Private Shared ReadOnly Prog As Reflection.Assembly = GetType(add_shield_walls.Main_Form).Assembly
 

@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-
 ''' <summary>Each job of place_designators, behind the licence checks, on the sample design.</summary>
 Public Class JobTests
     Implements IDisposable

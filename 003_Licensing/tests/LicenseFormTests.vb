@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-
 ''' <summary>The licensing library's own dialog, opened by ActivationRecord.Validate for a record without a licence.</summary>
 Public Class LicenseFormTests
     Private Shared ReadOnly Prog As Reflection.Assembly = GetType(place_designators.Main_Form).Assembly

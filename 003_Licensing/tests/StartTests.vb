@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-
 ''' <summary>The start of place_designators: its licence check, and behind the checks the start-up set-up after the connect.</summary>
 Public Class StartTests
     Private Shared ReadOnly Prog As Reflection.Assembly = GetType(place_designators.Main_Form).Assembly

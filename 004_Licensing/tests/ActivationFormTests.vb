@@ -1,6 +1,3 @@
-Imports System.IO
-Imports Xunit
-
 ''' <summary>The licensing library's own dialog, opened by LicenseClient.Activate for a client without a licence.</summary>
 Public Class ActivationFormTests
     Private Shared ReadOnly Prog As Reflection.Assembly = GetType(RF_and_Power_Pin_Exit.Main_Form).Assembly

@@ -1,5 +1,3 @@
-Imports Xunit
-
 ''' <summary>
 ''' The start of RF_and_Power_Pin_Exit and its licensing library. The hidden table (DESIGN.md,
 ''' Hidden strings) is not held, so every string it gives is empty and every number 0.

@@ -1,8 +1,6 @@
 ' Test helper shared by every part's tests (linked into each test project): starts tests behind
 ' the licence checks as DESIGN.md says - loads a copy of a sample design as the running design of
 ' the host stand-in, sets a program's module globals and runs its Private members by reflection.
-Imports System.IO
-Imports System.Reflection
 
 Public Module Behind
     ''' <summary>Copies stubs/designs/name (the design and its Config folder) to a new temp folder and

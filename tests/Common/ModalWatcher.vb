@@ -1,8 +1,6 @@
 ' Test helper shared by every part's tests (linked into each test project): while it lives, a
 ' WinForms timer (it fires inside the nested loop of a modal dialog) closes every message box or
 ' modal dialog that opens, answering with Answer, and records its text in Messages.
-Imports System.Reflection
-Imports System.Windows.Forms
 
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 

@@ -2,8 +2,6 @@
 ' Main_Form.get_license) call but that stand nowhere in the project. Behaviour is worked out from
 ' those callers. The licence check stays in force: a record loads only when its licence text
 ' verifies against its activation key (TryValidate), and no key or licence is made here.
-Imports System.Reflection
-Imports System.Threading
 
 Namespace Licensing
 Partial Friend Class ActivationRecord

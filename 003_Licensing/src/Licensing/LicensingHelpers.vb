@@ -1,8 +1,5 @@
 ' The helper classes that the Licensing files use but that stand nowhere in the project. Each one
 ' carries only the members its callers use, with the behaviour worked out from those callers.
-Imports System.IO
-Imports System.Runtime.InteropServices
-Imports System.Security.Cryptography
 
 Namespace Licensing
 

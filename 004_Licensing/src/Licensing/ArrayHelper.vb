@@ -1,5 +1,3 @@
-Imports System.Text
-
 Namespace Licensing
     ''' <summary>
     ''' Shared byte and text helpers of the Licensing library, written from their callers in

@@ -1,6 +1,3 @@
-Imports System.Numerics
-Imports System.Security.Cryptography
-
 Namespace Licensing
     ''' <summary>
     ''' The public-key step of the licence signature (CryptoHelper.VerifyToken, MixKey) and of the

@@ -1,5 +1,3 @@
-Imports System.Runtime.InteropServices
-
 Namespace Licensing
     ''' <summary>
     ''' The operating-system calls of the Licensing library: the named seat semaphore (taken with

@@ -1,5 +1,3 @@
-Imports Microsoft.Win32
-
 Namespace Licensing
     ' Members of LicenseClient that its own files, ActivationForm, SessionInfo and the main form
     ' call and no file of the first commit holds. Each is written from its callers.

@@ -1,8 +1,3 @@
-Imports System.IO
-Imports System.Net
-Imports System.Xml
-Imports System.Globalization
-
 Namespace Licensing
 
     ''' <summary>Release of seats under another name (LicenseClient.SeatsInUse gives one back with Wait(1)).</summary>

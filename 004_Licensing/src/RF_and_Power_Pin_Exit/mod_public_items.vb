@@ -1,5 +1,3 @@
-Imports System.Math
-
 Namespace RF_and_Power_Pin_Exit
     ''' <summary>
     ''' The settings of a run that the form's files use unqualified (005's Automation_Module holds

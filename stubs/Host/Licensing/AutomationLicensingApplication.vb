@@ -1,6 +1,5 @@
 ' Stands in for the host's automation licence server (MGCPCBAutomationLicensing.Application). It
 ' always refuses: GetToken gives no token.
-Imports System.Runtime.InteropServices
 
 Namespace MGCPCBAutomationLicensing
     <ProgId("MGCPCBAutomationLicensing.Application")>

@@ -1,6 +1,5 @@
 ' Stands in for the math COM server (ProgId MGCMath.MathCom) that 003's document link
 ' (CadAutomation.ValidateDocument) creates: SquareRoot computes the square root.
-Imports System.Runtime.InteropServices
 
 Namespace MGCMath
     <ProgId("MGCMath.MathCom")>

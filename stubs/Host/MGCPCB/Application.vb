@@ -1,7 +1,6 @@
 ' Stands in for the PCB host's Application (MGCPCB). Every instance works on the one running
 ' design (StandIn.Design.Current, loaded from the file PCB_DESIGN names); GetObject attaches to it
 ' through the ProgId (stubs/HostObjects.vb).
-Imports System.Runtime.InteropServices
 
 Namespace MGCPCB
     <ProgId("MGCPCB.ExpeditionPCBApplication")>

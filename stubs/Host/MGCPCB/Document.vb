@@ -1,7 +1,6 @@
 ' Stands in for the PCB host's Document (MGCPCB): the running design (StandIn.Design). Collections,
 ' Put*, Pick, transactions, units and Save work on the model; Validate gives a key for 0 and
 ' accepts no token (licence checks stay in force).
-Imports System.Runtime.InteropServices
 
 Namespace MGCPCB
     Partial Public Class Document

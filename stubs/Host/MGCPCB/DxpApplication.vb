@@ -1,6 +1,5 @@
 ' Stands in for the PCB host's Application under the ProgId that 003 (place_designators) attaches
 ' to, "DxP.Application" with its version number: the same stand-in application.
-Imports System.Runtime.InteropServices
 
 Namespace MGCPCB
     <ProgId("DxP.Application")>

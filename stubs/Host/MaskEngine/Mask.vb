@@ -1,6 +1,5 @@
 ' Stands in for the mask engine's Mask (MASKENGINEAUTOMATIONCONTROLLERLib): a set of polygon shapes
 ' with boolean operations, oversize and point tests done by Clipper2.
-Imports Clipper2Lib
 
 Namespace MASKENGINEAUTOMATIONCONTROLLERLib
     Partial Public Class Mask

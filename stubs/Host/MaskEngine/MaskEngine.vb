@@ -1,7 +1,6 @@
 ' Stands in for the host's mask engine (MASKENGINEAUTOMATIONCONTROLLERLib.MaskEngine): masks of
 ' polygon shapes whose polygon work (or, subtract, oversize, paths with a width, point in polygon)
 ' is handed to Clipper2 (NuGet). Coordinates are kept in nanometres.
-Imports System.Runtime.InteropServices
 
 Namespace MASKENGINEAUTOMATIONCONTROLLERLib
     <ProgId("MGCPCBEngines.MaskEngine")>

@@ -1,7 +1,6 @@
 ' Stands in for the mask engine's Shape (MASKENGINEAUTOMATIONCONTROLLERLib), continued: the point
 ' array under the other names the code reads it by (Points, XY, Polygons) and Solid (False for a
 ' hole of the mask, whose outline runs the other way round).
-Imports Clipper2Lib
 
 Namespace MASKENGINEAUTOMATIONCONTROLLERLib
     Partial Public Class Shape

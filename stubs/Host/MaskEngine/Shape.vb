@@ -1,5 +1,4 @@
 ' Stands in for the mask engine's Shape (MASKENGINEAUTOMATIONCONTROLLERLib): one polygon of a mask.
-Imports Clipper2Lib
 
 Namespace MASKENGINEAUTOMATIONCONTROLLERLib
     Partial Public Class Shape

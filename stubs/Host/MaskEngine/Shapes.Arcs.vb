@@ -2,7 +2,6 @@
 ' an arc in a points array (start, centre with its radius in row 2, end) becomes points along it;
 ' a negative radius runs counterclockwise, a positive one clockwise, and the same start and end
 ' make a full circle.
-Imports Clipper2Lib
 
 Namespace MASKENGINEAUTOMATIONCONTROLLERLib
     Partial Public Class Shapes

@@ -1,6 +1,5 @@
 ' Stands in for the mask engine's Shapes collection (MASKENGINEAUTOMATIONCONTROLLERLib): adds
 ' polygons, paths with a width, other masks' or shapes' outlines to a mask.
-Imports Clipper2Lib
 
 Namespace MASKENGINEAUTOMATIONCONTROLLERLib
     Partial Public Class Shapes

@@ -1,6 +1,5 @@
 ' Stands in for the host's padstack editor dialog (PadstackEditorLib / MGCPCBLibraries): its
 ' database is the running design's padstacks. Shows nothing.
-Imports System.Runtime.InteropServices
 
 Namespace PadstackEditorLib
     <ProgId("MGCPCBLibraries.PadstackEditorDlg")>

@@ -26,9 +26,6 @@
 ' points, r 0 or left out for a plain vertex), cut=... (a cutout, repeatable), prop.NAME=VALUE
 ' (user property). Every other key lands in Attrs. Numbers use '.' as decimal point; all lengths
 ' are in the design line's unit (mils, inch, mm, um). Document.Save writes the same format back.
-Imports System.Globalization
-Imports System.IO
-Imports System.Text
 
 Namespace StandIn
     Partial Public Class Design
