@@ -75,6 +75,7 @@ Partial Public Class MainForm
 	End Sub
 	
 	Private Sub MainForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+		If IsDisposed Then Exit Sub		'the licence refusal in Load closed the form
 		
 		Dim original_color As Color = lbl_status_title.ForeColor
 		lbl_status_title.Font = New Font(lbl_status_title.Font, FontStyle.Bold)

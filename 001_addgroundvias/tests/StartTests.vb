@@ -2,13 +2,17 @@ Public Class StartTests
     Private Shared ReadOnly Prog As Reflection.Assembly = GetType(add_ground_vias.MainForm).Assembly
 
     <Fact>
-    Public Sub Start_WithoutLicenceFile_Refuses()
+    Public Sub Start_WithoutLicenceFile_ShowsItsMessageAndCloses()
         Dim home = Path.Combine(Path.GetTempPath(), "nolicence_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(home)
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", home)
-        Using form As New add_ground_vias.MainForm, w As New ModalWatcher
-            Assert.False(form.get_license())
+        SetGlobal(Prog, "Automation_Module", "app", Nothing)
+        ' The window the program starts (My.Forms.MainForm): Show runs its Load and then Shown.
+        Dim form = CType(Field(GetGlobal(Prog, "MyProject", "Forms"), "MainForm"), add_ground_vias.MainForm)
+        Using w As New ModalWatcher
+            form.Show()
             Assert.Contains("No license code has been applied", w.AllText)
+            Assert.True(form.IsDisposed)
         End Using
     End Sub
 
