@@ -150,7 +150,7 @@ Public Class JobTests
     Public Sub SoldermaskClearance_OnSurfaceTracesAndAreasWithItsWarnings()
         Using form = Start(), w As New ModalWatcher
             Run(form, "Cmd_add_sm_clearance_to_traceClick", form, EventArgs.Empty)
-            Dim gfx = StandIn.Design.Current.OfKind("fabgfx").ToList()
+            Dim gfx = StandIn.Design.Current.OfKind("fabgfx").Where(Function(f) f.Num("fab") = 3).ToList()
             Assert.Equal(4, gfx.Count)
             Assert.Contains(gfx(0).Points, Function(p) Math.Abs(p(0) - 8.1254) < 0.0001 AndAlso Math.Abs(p(1) - 29.8746) < 0.0001)
             SelectOnly("trace", Function(t) t.Layer = 3)

@@ -64,7 +64,7 @@ Public Class JobTests
             Dim d = StandIn.Design.Current
             Assert.Single(d.OfKind("userlayergfx").Where(Function(g) g.Str("userlayer") = "RF_WALLS"))
             Assert.Equal(CInt(MGCPCB.EPcbObstructType.epcbObstructTraceVia), CInt(d.OfKind("obstruct").Single().Num("type")))
-            Assert.Equal({1.0, 512.0}, d.OfKind("fabgfx").Select(Function(f) f.Num("side")).OrderBy(Function(x) x).ToArray())
+            Assert.Equal({1.0, 512.0}, d.OfKind("fabgfx").Where(Function(f) f.Num("fab") = 3).Select(Function(f) f.Num("side")).OrderBy(Function(x) x).ToArray())
             Dim dlg = Application.OpenForms.OfType(Of add_shield_walls.frm_get_hole_name)().Single()
             Assert.Equal({"Contour 0.5mm", "Rnd 1.0mm"}, CType(Field(dlg, "cbo_holes"), ComboBox).Items.Cast(Of String)().ToArray())
             Field(dlg, "cbo_holes").Text = "Rnd 1.0mm"
@@ -93,7 +93,7 @@ Public Class JobTests
             Assert.False(StandIn.Geo.InPolygon(outline, 10, 39.5))
             Assert.True(StandIn.Geo.InPolygon(outline, 30, 39.5))
             Assert.False(StandIn.Geo.InPolygon(d.OfKind("routeborder").Single().Points, 30, 39.9))
-            Dim ring = d.OfKind("fabgfx").ToList()
+            Dim ring = d.OfKind("fabgfx").Where(Function(f) f.Num("fab") = 3).ToList()
             Assert.Equal({1.0, 512.0}, ring.Select(Function(f) f.Num("side")).OrderBy(Function(x) x).ToArray())
             Assert.True(New MGCPCB.Geometry(d, ring(0).Points).IsClosed())
         End Using

@@ -121,14 +121,13 @@ Public Class JobTests
             Click(form, "Cmd_place_assy_refdesClick")
             WaitFor(form, Function() Doc().CurrentUnit <> MGCPCB.EPcbUnit.epcbUnitMils)
             Assert.Equal("1 REQUIRE FURTHER ATTENTION.", Status(form))
-            ' U1 (6 x 10 mm) and J1 (4 x 18 mm) are taller than wide: text turned to 90, centred, 60 mils high, Arial.
-            For Each t In {Fab("U1", 1), Fab("J1", 1)}
-                Assert.Equal(90.0, t.Num("orient"))
-                Assert.Equal(1.524, t.Num("height"), 3)
-                Assert.Equal("Arial", t.Str("font"))
-            Next
-            Assert.Equal({10.0, 13.0}, {Math.Round(Fab("U1", 1).Num("x"), 3), Fab("U1", 1).Num("y")})
-            Assert.Equal({50.0, 17.0}, {Math.Round(Fab("J1", 1).Num("x"), 3), Fab("J1", 1).Num("y")})
+            ' U1 (6 x 10 mm) is taller than wide: text turned to 90, centred, 60 mils high, Arial.
+            Dim u1 = Fab("U1", 1)
+            Assert.Equal({90.0, 1.524, 10.0, 13.0}, {u1.Num("orient"), Math.Round(u1.Num("height"), 3), Math.Round(u1.Num("x"), 3), u1.Num("y")})
+            Assert.Equal("Arial", u1.Str("font"))
+            ' J1's assembly outline graphic (a polygon, 49..51 x 15..19) fills its centre: the text shrinks to 35 mils, level, left of it.
+            Dim j1 = Fab("J1", 1)
+            Assert.Equal({0.0, 0.889, 48.213, 17.0}, {j1.Num("orient"), Math.Round(j1.Num("height"), 3), Math.Round(j1.Num("x"), 3), j1.Num("y")})
             Assert.Equal(10 * 0.0254, Fab("ATP1", 1).Num("height"), 4)
             Assert.Equal({"ATP1"}, FixList(form))
             Assert.Contains("ATP1", File.ReadAllText(place_designators.Module_Public_Items.error_file_path))
@@ -375,7 +374,7 @@ Public Class JobTests
             Assert.Equal(10, grid.Count)
             Assert.All(grid, Sub(g) Assert.Equal({2.0, 1.0}, {g.Num("fab"), g.Num("side")}))
             Click(dlg, "cmd_delete_reference_grid_Click")
-            Assert.Empty(StandIn.Design.Current.OfKind("fabgfx"))
+            Assert.Equal({"J1"}, StandIn.Design.Current.OfKind("fabgfx").Select(Function(g) g.Str("comp")))
         End Using
     End Sub
 

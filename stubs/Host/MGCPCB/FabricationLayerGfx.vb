@@ -1,5 +1,5 @@
 ' Stands in for the PCB host's FabricationLayerGfx (MGCPCB): a "fabgfx" line (fab = the
-' EPcbFabricationType number, side 1 or 512, width, filled, pts).
+' EPcbFabricationType number, side 1 or 512, width, filled, pts) and the kind of its outline.
 Namespace MGCPCB
     <StandIn.Kind("fabgfx")>
     Partial Public Class FabricationLayerGfx
@@ -20,5 +20,12 @@ Namespace MGCPCB
                 Return CType(CInt(Data.Num("side", 1)), EPcbSide)
             End Get
         End Property
+
+        ''' <summary>The kind of outline its geometry is: "Circle", "Polygon" (closed) or "Line".</summary>
+        Public Function DisplayStringType() As String
+            Dim g = Geometry
+            If g.IsCircle() Then Return "Circle"
+            Return If(g.IsClosed(), "Polygon", "Line")
+        End Function
     End Class
 End Namespace
