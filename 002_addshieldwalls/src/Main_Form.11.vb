@@ -40,11 +40,11 @@ Partial Public Class Main_Form
 
                         this_ugfx = doc.PutUserLayerGfx(current_ul, 0.0, pts_count, this_wire_form, True, Nothing, MGCPCB.EPcbUnit.epcbUnitCurrent)
 
-                        ' Every void in the mask is cut from every solid wall, not only from the
-                        ' solid that encloses it.
+                        ' A void of the mask is cut only from the solid wall whose outline holds it.
                         For Each void_shape In walls.Shapes
                             If Not void_shape.Solid Then
-                                this_ugfx.Geometry.PutCutout(void_shape.XY(MASKENGINEAUTOMATIONCONTROLLERLib.EMaskEngineUnit.emeUnitCurrent), MGCPCB.EPcbUnit.epcbUnitCurrent)
+                                this_wire_form = void_shape.XY(MASKENGINEAUTOMATIONCONTROLLERLib.EMaskEngineUnit.emeUnitCurrent)
+                                If this_ugfx.Geometry.IsPointEnclosed(this_wire_form(0, 0), this_wire_form(1, 0), MGCPCB.EPcbUnit.epcbUnitCurrent) Then this_ugfx.Geometry.PutCutout(this_wire_form, MGCPCB.EPcbUnit.epcbUnitCurrent)
                             End If
                         Next
 

@@ -427,7 +427,7 @@ next_iteration:
                 txt_route_border_offset.Text = route_border_offset
 
                 cutout_clearance = cutout_clearance_save
-                txt_cutout_to_route_clearance.Text = cutout_clearance
+                txt_wall_cutout_clearance.Text = cutout_clearance
 
         End Select
     End Sub

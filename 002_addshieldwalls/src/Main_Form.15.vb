@@ -208,11 +208,11 @@ Partial Public Class Main_Form
 
 
     ''' <summary>
-    ''' CheckedChanged fires when a button is cleared as well as when it is set. set_shield_mode can
-    ''' therefore run for both buttons in one switch.
+    ''' CheckedChanged fires when a button is cleared as well as when it is set. Only the button
+    ''' being set runs set_shield_mode, so one switch saves or restores the clearances once.
     ''' </summary>
     Private Sub rb_shields_go_through_CheckedChanged(sender As Object, e As EventArgs) Handles rb_shields_go_through.CheckedChanged
-        set_shield_mode()
+        If rb_shields_go_through.Checked Then set_shield_mode()
     End Sub
 
     ''' <summary>
@@ -454,7 +454,7 @@ Partial Public Class Main_Form
     End Sub
 
     Private Sub rb_shields_touch_CheckedChanged(sender As Object, e As EventArgs) Handles rb_shields_touch.CheckedChanged
-        set_shield_mode()
+        If rb_shields_touch.Checked Then set_shield_mode()
     End Sub
 
     Private Sub cmd_combine_shapes_Click(sender As Object, e As EventArgs) Handles cmd_combine_shapes.Click

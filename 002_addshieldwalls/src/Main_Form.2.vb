@@ -130,6 +130,7 @@ Partial Public Class Main_Form
             chk_sm_board_outine.Checked = True     ' make boardoutline enclose screw mount holes
             bo_sm_clearance = True
             trace_removal = True
+            via_removal = True
 
             ' Interval is set before Start so the first tick already uses 200 ms.
             PollTimer.Enabled = True

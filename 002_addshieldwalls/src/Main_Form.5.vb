@@ -118,6 +118,7 @@ Partial Public Class Main_Form
             ' When TransactionStart returns False, nothing is written and no error is raised.
             If doc.TransactionStart( EPcbDRCMode.epcbDRCModeNone ) Then
                 For Each m In mrow2.Shapes
+                    If m.Solid = False Then Continue For
                     objs = m.Points( EMaskEngineUnit.emeUnitCurrent )
                     n_pts = UBound( objs, 2 ) + 1
                     brd_out = doc.PutBoardOutline( n_pts, objs, 0, EPcbUnit.epcbUnitCurrent )
@@ -137,6 +138,7 @@ Partial Public Class Main_Form
             ' This shrinks mrow2 in place, and the later steps start from the smaller shape.
             mrow2.Oversize( route_border_offset * -1 )
             For Each m In mrow2.Shapes
+                If m.Solid = False Then Continue For
                 objs = m.Points( EMaskEngineUnit.emeUnitCurrent )
                 n_pts = UBound( objs, 2 ) + 1
                 If doc.TransactionStart( EPcbDRCMode.epcbDRCModeNone ) Then

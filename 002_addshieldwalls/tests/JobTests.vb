@@ -10,6 +10,7 @@ Public Class JobTests
     <Fact>
     Public Sub AddWalls_TouchMode_PutsShieldObjects()
         Using w As New ModalWatcher With {.Answer = DialogResult.No}, form = ShieldWalls.Start()
+            StandIn.Design.Current.Add(StandIn.Design.ParseLine("via" & vbTab & "x=30.3" & vbTab & "y=14" & vbTab & "padstack=VIA_0.5_0.25" & vbTab & "net=SIG1" & vbTab & "start=1" & vbTab & "end=4"))
             Run(form, "Cmd_add_wallClick", form, EventArgs.Empty)
             Assert.NotEmpty(Shields("fabgfx"))
             Assert.All(Shields("fabgfx"), Sub(f) Assert.Equal(1, f.Num("side")))
@@ -17,15 +18,20 @@ Public Class JobTests
             Assert.All(Shields("userlayergfx"), Sub(g) Assert.Equal("RF_WALLS", g.Str("userlayer")))
             Assert.All(Shields("area"), Sub(a) Assert.Equal(("GND", 1), (a.Net, a.Layer)))
             Assert.Equal(Shields("area").Count, Shields("placeobstruct").Count)
-            ' The wall at x = 30 is cut where SIG1 crosses it (y = 30) and at the cleared gap (y = 18..22).
-            Dim inWall = Function(x As Double, y As Double) Shields("area").Any(Function(a) StandIn.Geo.InPolygon(a.Points, x, y))
-            Assert.Equal({True, False, False}, {inWall(30, 25), inWall(30, 30), inWall(30, 20)})
+            ' The wall at x = 30 is cut where SIG1 crosses it (y = 30), at the cleared gap (y = 18..22)
+            ' and beside the SIG1 via at 30.3, 14.
+            Dim inWall = Function(x As Double, y As Double) Shields("area").Any(Function(a) Covers(a, x, y))
+            Assert.Equal({True, False, False, False}, {inWall(30, 25), inWall(30, 30), inWall(30, 20), inWall(30.2, 14)})
+            ' On the output layer: the external walls along all four sides, the inside wall and the boss.
+            Dim onOutput = Function(x As Double, y As Double) Shields("userlayergfx").Any(Function(g) Covers(g, x, y))
+            Assert.All({onOutput(0.5, 20), onOutput(59.5, 20), onOutput(30, 0.5), onOutput(30, 39.5), onOutput(30, 25), onOutput(6, 5)}, Sub(b) Assert.True(b))
         End Using
     End Sub
 
-    ''' <summary>True when x, y lies in the object's outline and in none of its cutouts.</summary>
+    ''' <summary>True when x, y lies in the object's outline and in none of its cutouts (circles too).</summary>
     Private Shared Function Covers(it As StandIn.Item, x As Double, y As Double) As Boolean
-        Return StandIn.Geo.InPolygon(it.Points, x, y) AndAlso Not it.Cutouts.Any(Function(c) StandIn.Geo.InPolygon(c, x, y))
+        Dim inside = Function(pts As List(Of Double())) New MGCPCB.Geometry(it.Owner, pts).IsPointEnclosed(x, y)
+        Return inside(it.Points) AndAlso Not it.Cutouts.Any(inside)
     End Function
 
     ''' <summary>Adds a SHIELDS-tagged square (x, y to x + 4, y + 4) of the kind to the running design.</summary>
@@ -64,6 +70,8 @@ Public Class JobTests
             Dim d = StandIn.Design.Current
             Assert.Single(d.OfKind("userlayergfx").Where(Function(g) g.Str("userlayer") = "RF_WALLS"))
             Assert.Equal(CInt(MGCPCB.EPcbObstructType.epcbObstructTraceVia), CInt(d.OfKind("obstruct").Single().Num("type")))
+            ' Half the wall (10 mils), route clearance (10) and cutout clearance (30) each side of x = 30.
+            Assert.Equal(28.73, d.OfKind("obstruct").Single().Points.Min(Function(p) p(0)), 2)
             Assert.Equal({1.0, 512.0}, d.OfKind("fabgfx").Select(Function(f) f.Num("side")).OrderBy(Function(x) x).ToArray())
             Dim dlg = Application.OpenForms.OfType(Of add_shield_walls.frm_get_hole_name)().Single()
             Assert.Equal({"Contour 0.5mm", "Rnd 1.0mm"}, CType(Field(dlg, "cbo_holes"), ComboBox).Items.Cast(Of String)().ToArray())
@@ -78,13 +86,14 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 3, a wall across the board outline: the outline and route border are put anew
-    ''' around the wall's cutout, with a solder mask ring along the new outline.</summary>
+    ''' <summary>Job 3, a wall across the board outline (with an inside wall): the outline and route
+    ''' border are put anew around the wall's cutout, with a solder mask ring along the new outline.</summary>
     <Fact>
     Public Sub AddWalls_GoThroughAcrossTheOutline_PutsNewOutlineAndRouteBorder()
         Using w As New ModalWatcher With {.Answer = DialogResult.No}, form = ShieldWalls.Start()
             Field(form, "rb_shields_go_through").Checked = True
             Dim d = StandIn.Design.Current
+            Wall().Selected = True
             Dim across As New StandIn.Item("userlayergfx") With {.Selected = True, .Points = New List(Of Double()) From {New Double() {10, 30, 0}, New Double() {10, 45, 0}}}
             across.Attrs("userlayer") = "RF_WALLS_INTERNAL"
             d.Add(across)
@@ -104,11 +113,13 @@ Public Class JobTests
     <Fact>
     Public Sub ExternalWalls_AlongTheBoardOutline()
         Using w As New ModalWatcher With {.Answer = DialogResult.No}, form = ShieldWalls.Start()
+            StandIn.Design.Current.Add(StandIn.Design.ParseLine("trace" & vbTab & "layer=1" & vbTab & "net=GND" & vbTab & "width=0.2" & vbTab & "pts=20,0.5 20,3"))
             Run(form, "cmd_add_touch_shields_to_board_outline_Click", form, EventArgs.Empty)
-            ' A band just inside the route border (1 mm in from the edge), open in the middle.
+            ' A band just inside the route border (1 mm in from the edge), open in the middle, not
+            ' cut at the chassis net's (GND) trace.
             Dim area = Shields("area").Single()
             Assert.Equal(("GND", 1), (area.Net, area.Layer))
-            Assert.Equal({True, False}, {Covers(area, 30, 1.3), Covers(area, 30, 20)})
+            Assert.Equal({True, False, True}, {Covers(area, 30, 1.3), Covers(area, 30, 20), Covers(area, 20, 1.3)})
             Assert.True(Covers(Shields("placeobstruct").Single(), 30, 1.3))
             Assert.True(Shields("fabgfx").Any(Function(f) Covers(f, 30, 0.5)))
         End Using
@@ -217,9 +228,12 @@ Public Class JobTests
     Public Sub ClearMountingHoles_CutsTheAreasOverEachHole()
         Using w As New ModalWatcher, form = ShieldWalls.Start()
             Dim plane = StandIn.Design.Current.OfKind("area").First(Function(a) a.Layer = 2)
+            ' Two areas that reach into the hole's clearance from either side.
+            Dim left = PutShield("area", -0.4, 33), right = PutShield("area", 6.4, 33)
             Run(form, "cmd_clear_mtg_holes_Click", form, EventArgs.Empty)
             ' MH1 at 5, 35: drill 2 mm, grown by 0.5 mm.
             Assert.Equal({False, False, True}, {Covers(plane, 5, 35), Covers(plane, 5 + 1.4, 35), Covers(plane, 5 + 1.6, 35)})
+            Assert.Equal({False, False}, {Covers(left, 3.55, 35), Covers(right, 6.45, 35)})
         End Using
     End Sub
 
@@ -241,6 +255,9 @@ Public Class JobTests
             Assert.Equal((0, 1), (CInt(g("shield_mode")), CInt(g("shield_side"))))
             ' The bottom side takes the clear layer's "_2" twin.
             Assert.Equal("RF_WALLS_CLEAR_2", Field(form, "cbo_rf_walls_clear_userlayer").Text)
+            ' Back to go-through: the route border offset and cutout clearance come back (20, 30 mils).
+            Field(form, "rb_shields_go_through").Checked = True
+            Assert.Equal({0.508, 0.762}, {CDbl(g("route_border_offset")), CDbl(g("cutout_clearance"))})
             CType(Field(form, "cbo_rf_walls_output_userlayer"), ComboBox).SelectedItem = "a22"
             Assert.Equal("a22", g("rf_walls_output_userlayer"))
             Run(form, "lbl_wall_thickness_MouseEnter", form, EventArgs.Empty)

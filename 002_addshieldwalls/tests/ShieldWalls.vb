@@ -28,7 +28,7 @@ Public Module ShieldWalls
             Directory.CreateDirectory(setupDir)
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "setup_files", "add_shield_walls_setup.txt"), Path.Combine(setupDir, "add_shield_walls_setup.txt"))
         End If
-        Dim form As New add_shield_walls.Main_Form
+        Dim form = Window()
         Try
             Run(form, "Main_Form_Shown", form, EventArgs.Empty)
             ' The poll timer's first tick fills the boxes from the lists.
@@ -37,5 +37,11 @@ Public Module ShieldWalls
             If made Then Directory.Delete(setupDir, True)
         End Try
         Return form
+    End Function
+
+    ''' <summary>The window the program itself starts: its default instance, My.Forms.Main_Form (made
+    ''' anew once the last one is closed).</summary>
+    Public Function Window() As add_shield_walls.Main_Form
+        Return Field(Prog.GetType("add_shield_walls.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), "Main_Form")
     End Function
 End Module

@@ -6,7 +6,7 @@ Public Class StartTests
         Dim home = Path.Combine(Path.GetTempPath(), "nolicence_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(home)
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", home)
-        Using form As New add_shield_walls.Main_Form, w As New ModalWatcher
+        Using form = ShieldWalls.Window(), w As New ModalWatcher
             Assert.False(form.get_license())
             Assert.Contains("No license code has been applied", w.AllText)
         End Using

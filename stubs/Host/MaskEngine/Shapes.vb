@@ -25,12 +25,12 @@ Namespace MASKENGINEAUTOMATIONCONTROLLERLib
                 Dim pt As New Point64(CLng(CDbl(a.GetValue(0, i)) * s), CLng(CDbl(a.GetValue(1, i)) * s))
                 If p.Count = 0 OrElse p(p.Count - 1).X <> pt.X OrElse p(p.Count - 1).Y <> pt.Y Then p.Add(pt)
             Next
-            If p.Count > 1 AndAlso p(0).X = p(p.Count - 1).X AndAlso p(0).Y = p(p.Count - 1).Y Then p.RemoveAt(p.Count - 1)
             Return p
         End Function
 
         Public Function AddByPointsArray(count As Integer, pts As Object, Optional filled As Boolean = True, Optional eUnit As EMaskEngineUnit = EMaskEngineUnit.emeUnitCurrent) As Shape
             Dim p = ToPath(count, pts, eUnit)
+            If p.Count > 1 AndAlso p(0).X = p(p.Count - 1).X AndAlso p(0).Y = p(p.Count - 1).Y Then p.RemoveAt(p.Count - 1)
             If Not Clipper.IsPositive(p) Then p.Reverse()
             Dim shp As New Shape(Owner, p)
             List.Add(shp)
