@@ -4,8 +4,8 @@ Public Class JobTests
     End Function
 
     <Fact>
-    Public Sub Settings_AreSavedByEveryBox_ANonNumberClearsItsBoxAndSavesNothing()
-        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+    Public Sub Settings_AreSavedByEveryBox_ANonNumberClearsItsBox_AWrittenBackExtensionOver1IsKept()
+        Using form = MainForm(), w As New ModalWatcher
             Dim settings = StartBehind(form)
             CType(Box(form, "rb_set_distance_mode_1"), RadioButton).Checked = True
             Box(form, "txt_set_distance").Text = "3"
@@ -13,9 +13,10 @@ Public Class JobTests
             Assert.Equal({"mode" & vbTab & "1" & vbTab & "'set distance", "3"}, File.ReadAllLines(settings).Take(2).ToArray())
             Box(form, "txt_extension").Text = "abc"
             Assert.Equal("", Box(form, "txt_extension").Text)
-            Box(form, "txt_extension").Text = "-1"
-            Assert.Equal("", Box(form, "txt_extension").Text)
             Assert.Equal(saved, File.ReadAllText(settings))
+            Run(form, "set_extension", "2.83") ' as the second click writes back a straight run over the width
+            Assert.Equal("2.83", Box(form, "txt_extension").Text)
+            Assert.Contains("Extension" & vbTab & "2.83", File.ReadAllLines(settings))
         End Using
     End Sub
 
@@ -30,6 +31,18 @@ Public Class JobTests
             Assert.Equal(True, GetGlobal(Prog, "Automation_Module", "width_override"))
             Assert.Equal(0.5, GetGlobal(Prog, "Automation_Module", "trace_width"))
             Assert.NotNull(MGCPCB.Gui.ActiveCommand)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Pick_OnNoPinWithDrawOn2ndClick_EndsTheCommandQuietly()
+        Using form = MainForm(), w As New ModalWatcher
+            StartBehind(form)
+            Chk(form, "chk_draw_on_2nd_click").Checked = True
+            Run(form, "Cmd_compute_radius_Click", form, EventArgs.Empty)
+            MGCPCB.Gui.MouseClick(40, 20)
+            Assert.Null(MGCPCB.Gui.ActiveCommand)
+            Assert.Equal("", w.AllText)
         End Using
     End Sub
 

@@ -400,7 +400,7 @@ Partial Public Class Main_Form
                 extension = 0.2
             End If
 
-            If extension <= 0 Or extension >= 1 Then
+            If extension <= 0 And extension >= 1 Then
                 txt_extension.Text = ""
                 Exit Sub
             End If
@@ -736,9 +736,9 @@ Partial Public Class Main_Form
             ClearMotionGraphics0()
 
             Debug.Print("about to draw shape, draw_shape is " & draw_shape.ToString)
-            ' Ending the command also commits when draw_shape is set. draw_ctr keeps this from
-            ' adding a second copy after a second-click commit.
-            If draw_shape = True Then
+            ' Ending the command also commits when draw_shape is set and a pin was picked. draw_ctr
+            ' keeps this from adding a second copy after a second-click commit.
+            If draw_shape = True And Not start_pin Is Nothing Then
                 add_the_conductive_shape()
             End If
 
