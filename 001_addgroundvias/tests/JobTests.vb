@@ -9,7 +9,7 @@ Public Class JobTests
         SetGlobal(Prog, "Automation_Module", "app", app)
         SetGlobal(Prog, "Automation_Module", "doc", app.ActiveDocument)
         SetGlobal(Prog, "Automation_Module", "go_run", False)
-        Dim form As New add_ground_vias.MainForm
+        Dim form As add_ground_vias.MainForm = MyForm(Prog, "MainForm")
         Run(form, "MainForm_Shown", form, EventArgs.Empty)
         Return form
     End Function

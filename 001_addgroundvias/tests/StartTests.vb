@@ -8,7 +8,7 @@ Public Class StartTests
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", home)
         SetGlobal(Prog, "Automation_Module", "app", Nothing)
         ' The window the program starts (My.Forms.MainForm): Show runs its Load and then Shown.
-        Dim form = CType(Field(GetGlobal(Prog, "MyProject", "Forms"), "MainForm"), add_ground_vias.MainForm)
+        Dim form As add_ground_vias.MainForm = MyForm(Prog, "MainForm")
         Using w As New ModalWatcher
             form.Show()
             Assert.Contains("No license code has been applied", w.AllText)
@@ -23,7 +23,7 @@ Public Class StartTests
         Dim app As New MGCPCB.Application
         SetGlobal(Prog, "Automation_Module", "app", app)
         SetGlobal(Prog, "Automation_Module", "doc", app.ActiveDocument)
-        Using form As New add_ground_vias.MainForm, w As New ModalWatcher
+        Using form As add_ground_vias.MainForm = MyForm(Prog, "MainForm"), w As New ModalWatcher
             Run(form, "MainForm_Shown", form, EventArgs.Empty)
             Assert.Equal("", w.AllText)
             Dim nets = CType(Field(form, "cbo_ground_plane_net"), ComboBox)

@@ -42,6 +42,6 @@ Public Module ShieldWalls
     ''' <summary>The window the program itself starts: its default instance, My.Forms.Main_Form (made
     ''' anew once the last one is closed).</summary>
     Public Function Window() As add_shield_walls.Main_Form
-        Return Field(Prog.GetType("add_shield_walls.My.MyProject").GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), "Main_Form")
+        Return MyForm(Prog, "Main_Form")
     End Function
 End Module

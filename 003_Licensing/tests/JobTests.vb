@@ -28,7 +28,7 @@ Public Class JobTests
         Dim home = Path.Combine(Path.GetTempPath(), "sddhome_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(home, "Font"))
         place_designators.Module_Public_Items.sdd_home = home
-        Dim form As New place_designators.Main_Form
+        Dim form As place_designators.Main_Form = GetGlobal(Prog, "AddinForms", "MainForm")
         Dim h = form.Handle
         Run(form, "list_fonts")
         Assert.True(form.setup_initial_values())

@@ -7,7 +7,7 @@ Public Class StartTests
         Dim home = Path.Combine(Path.GetTempPath(), "nolicence_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(home)
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", home)
-        Using form As New place_designators.Main_Form, w As New ModalWatcher
+        Using form As place_designators.Main_Form = GetGlobal(Prog, "AddinForms", "MainForm"), w As New ModalWatcher
             Assert.False(form.get_license())
             Assert.Contains("Failed to find the application data file that contains your license", w.AllText)
         End Using
@@ -19,7 +19,7 @@ Public Class StartTests
         Directory.CreateDirectory(Path.Combine(home, "place_designators"))
         File.WriteAllText(Path.Combine(home, "place_designators", "Place Designator Strings.txt"), "**LICENSED COPY**~QUJDREVGR0g=" & vbLf)
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", home)
-        Using form As New place_designators.Main_Form, w As New ModalWatcher
+        Using form As place_designators.Main_Form = GetGlobal(Prog, "AddinForms", "MainForm"), w As New ModalWatcher
             Assert.False(form.get_license())
             Assert.Contains("Error purchasing the product", w.AllText)
         End Using
@@ -44,7 +44,7 @@ Public Class StartTests
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "support_files", "config.txt"), Path.Combine(support, "config.txt"))
         End If
         Try
-            Using form As New place_designators.Main_Form, w As New ModalWatcher
+            Using form As place_designators.Main_Form = GetGlobal(Prog, "AddinForms", "MainForm"), w As New ModalWatcher
                 Run(form, "list_fonts")
                 Assert.True(form.setup_initial_values())
                 form.get_reflist_to_show(app.ActiveDocument.Components(MGCPCB.EPcbSelectionType.epcbSelectAll, MGCPCB.EPcbComponentType.epcbCompAll, MGCPCB.EPcbCelltype.epcbCelltypePackage, ""))

@@ -22,7 +22,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub CreateShape_ReadsTheSavedSettingsForTheShape()
-        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+        Using form = MainForm(), w As New ModalWatcher
             StartBehind(form)
             Chk(form, "chk_width_override").Checked = True
             Box(form, "txt_width_override").Text = "0.5"
@@ -48,7 +48,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub Pick_WithABendOver90Degrees_DrawsTheXInsteadOfTheShape()
-        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+        Using form = MainForm(), w As New ModalWatcher
             StartBehind(form)
             Box(form, "txt_bend_angle").Text = "120"
             Run(form, "Cmd_compute_radius_Click", form, EventArgs.Empty)
@@ -61,7 +61,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub DrawOn2ndClick_KeepOnTop_Exit()
-        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+        Using form = MainForm(), w As New ModalWatcher
             StartBehind(form)
             Dim h = form.Handle ' Close raises FormClosing only on a form with a window
             Chk(form, "chk_draw_on_2nd_click").Checked = True
@@ -76,7 +76,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub Pick_DrawsTheExitShapeOnThePinsNetAndWritesBackTheBend()
-        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+        Using form = MainForm(), w As New ModalWatcher
             StartBehind(form)
             Dim h = form.Handle ' the second click writes back through Invoke, which needs it
             Chk(form, "chk_draw_on_2nd_click").Checked = True

@@ -29,7 +29,7 @@ Public Module Setup
 
     ''' <summary>The program's own default window, My.Forms.Main_Form (Friend in the program).</summary>
     Public Function MainForm() As RF_and_Power_Pin_Exit_Configuration.Main_Form
-        Return CType(Field(GetGlobal(Prog, "MyProject", "Forms"), "Main_Form"), RF_and_Power_Pin_Exit_Configuration.Main_Form)
+        Return MyForm(Prog, "Main_Form")
     End Function
 
     Public Function Box(form As Form, name As String) As Control

@@ -2,7 +2,7 @@ Public Class StartTests
     <Fact>
     Public Sub Start_WithoutLicenceFile_Refuses()
         NewLocalData(False)
-        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+        Using form = MainForm(), w As New ModalWatcher
             Assert.False(form.get_license())
             Assert.Contains("No license code has been applied", w.AllText)
         End Using
@@ -10,7 +10,7 @@ Public Class StartTests
 
     <Fact>
     Public Sub Shown_BehindTheChecks_FillsDefaultsAndWritesSettings()
-        Using form As New RF_and_Power_Pin_Exit_Configuration.Main_Form, w As New ModalWatcher
+        Using form = MainForm(), w As New ModalWatcher
             Dim settings = StartBehind(form)
             Assert.Equal("", w.AllText)
             Assert.Equal("Distance (mm)", Box(form, "lbl_set_distance").Text)

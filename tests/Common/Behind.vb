@@ -47,6 +47,11 @@ Public Module Behind
         Return t.GetProperty(member, BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(Nothing)
     End Function
 
+    ''' <summary>The window the program itself starts: its default instance My.Forms.name.</summary>
+    Public Function MyForm(asm As Assembly, name As String) As Object
+        Return Field(GetGlobal(asm, "MyProject", "Forms"), name)
+    End Function
+
     ''' <summary>Runs an instance member (Private too) of obj by name.</summary>
     Public Function Run(obj As Object, member As String, ParamArray args As Object()) As Object
         Dim m = obj.GetType().GetMethods(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).First(Function(x) x.Name = member AndAlso x.GetParameters().Length = args.Length)
