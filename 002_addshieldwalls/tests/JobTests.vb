@@ -228,8 +228,8 @@ Public Class JobTests
     Public Sub ClearMountingHoles_CutsTheAreasOverEachHole()
         Using w As New ModalWatcher, form = ShieldWalls.Start()
             Dim plane = StandIn.Design.Current.OfKind("area").First(Function(a) a.Layer = 2)
-            ' Two areas that reach into the hole's clearance from either side.
-            Dim left = PutShield("area", -0.4, 33), right = PutShield("area", 6.4, 33)
+            ' Two areas that reach into the hole's clearance from either side, the right one round (centre 8, 35, r 2.5).
+            Dim left = PutShield("area", -0.4, 33), right = StandIn.Design.Current.Add(StandIn.Design.ParseLine("area" & vbTab & "layer=1" & vbTab & "net=GND" & vbTab & "pts=10.5,35 8,35,2.5 10.5,35"))
             Run(form, "cmd_clear_mtg_holes_Click", form, EventArgs.Empty)
             ' MH1 at 5, 35: drill 2 mm, grown by 0.5 mm.
             Assert.Equal({False, False, True}, {Covers(plane, 5, 35), Covers(plane, 5 + 1.4, 35), Covers(plane, 5 + 1.6, 35)})

@@ -103,7 +103,8 @@ Namespace MGCPCB
                 Dim pts = Me.Pts
                 Dim grow = Width / 2
                 If pts.Count = 0 Then Return New Extrema(D, 0, 0, 0, 0)
-                Return New Extrema(D, pts.Min(Function(p) p(0)) - grow, pts.Min(Function(p) p(1)) - grow, pts.Max(Function(p) p(0)) + grow, pts.Max(Function(p) p(1)) + grow)
+                Dim b = New StandIn.Item("") With {.Points = pts}.Bounds()
+                Return New Extrema(D, b(0) - grow, b(1) - grow, b(2) + grow, b(3) + grow)
             End Get
         End Property
     End Class
