@@ -103,7 +103,7 @@ Namespace MGCPCB
                 Dim pts = Me.Pts
                 Dim grow = Width / 2
                 If pts.Count = 0 Then Return New Extrema(D, 0, 0, 0, 0)
-                Dim b = New StandIn.Item("") With {.Points = pts}.Bounds()
+                Dim b = StandIn.Geo.Bounds(pts)
                 Return New Extrema(D, b(0) - grow, b(1) - grow, b(2) + grow, b(3) + grow)
             End Get
         End Property

@@ -51,6 +51,13 @@ Namespace StandIn
             Return res
         End Function
 
+        ''' <summary>min x, min y, max x, max y of the points; an arc's centre (radius in its third
+        ''' value) spans its whole circle.</summary>
+        Public Function Bounds(pts As IEnumerable(Of Double())) As Double()
+            Dim r = Function(p As Double()) If(p.Length > 2, Math.Abs(p(2)), 0)
+            Return {pts.Min(Function(p) p(0) - r(p)), pts.Min(Function(p) p(1) - r(p)), pts.Max(Function(p) p(0) + r(p)), pts.Max(Function(p) p(1) + r(p))}
+        End Function
+
         Public Function BoxesTouch(a As Double(), b As Double()) As Boolean
             Return a IsNot Nothing AndAlso b IsNot Nothing AndAlso a(0) <= b(2) AndAlso b(0) <= a(2) AndAlso a(1) <= b(3) AndAlso b(1) <= a(3)
         End Function

@@ -70,9 +70,7 @@ Namespace StandIn
             Dim pts As IEnumerable(Of Double()) = Points
             If Points.Count = 0 AndAlso Attrs.ContainsKey("x") Then pts = {New Double() {Num("x"), Num("y"), 0}}
             If Not pts.Any() Then Return Nothing
-            ' An arc's centre (radius in its third value) spans its whole circle.
-            Dim r = Function(p As Double()) If(p.Length > 2, Math.Abs(p(2)), 0)
-            Return {pts.Min(Function(p) p(0) - r(p)), pts.Min(Function(p) p(1) - r(p)), pts.Max(Function(p) p(0) + r(p)), pts.Max(Function(p) p(1) + r(p))}
+            Return Geo.Bounds(pts)
         End Function
     End Class
 End Namespace
