@@ -97,4 +97,26 @@ Public Class JobTests
             Assert.Equal("0", Box(form, "txt_base_extension").Text)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Pick_InTheBoxOfAnEarlierBendsCircle_PreviewsAndWritesBackItsOwnBend()
+        Using form = MainForm(), w As New ModalWatcher
+            StartBehind(form)
+            Dim h = form.Handle
+            Chk(form, "chk_draw_on_2nd_click").Checked = True
+            ' The shape of the test above, bent round a circle centred at 24.85, -3.25 (radius 7.15).
+            Run(form, "Cmd_compute_radius_Click", form, EventArgs.Empty)
+            MGCPCB.Gui.MouseClick(24, 3.4)
+            MGCPCB.Gui.MouseMove(30, 1)
+            MGCPCB.Gui.MouseClick(30, 1)
+            ' 31, -1 lies in that circle's box, but 1.6 mm below the shape: nothing there to snap to.
+            Run(form, "Cmd_compute_radius_Click", form, EventArgs.Empty)
+            MGCPCB.Gui.MouseClick(24, 3.4)
+            MGCPCB.Gui.MouseMove(31, -1)
+            ' The preview alone: no X (two lines) and no snap marker beside it.
+            Assert.Equal(1, CType(GetGlobal(Prog, "Automation_Module", "doc"), MGCPCB.Document).ActiveView.MotionGfx.Count)
+            MGCPCB.Gui.MouseClick(31, -1)
+            Assert.Equal("4.23", Box(form, "txt_bend_radius").Text)
+        End Using
+    End Sub
 End Class

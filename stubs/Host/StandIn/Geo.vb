@@ -51,11 +51,29 @@ Namespace StandIn
             Return res
         End Function
 
-        ''' <summary>min x, min y, max x, max y of the points; an arc's centre (radius in its third
-        ''' value) spans its whole circle.</summary>
+        ''' <summary>min x, min y, max x, max y of an outline. An arc (its centre, with the radius in its
+        ''' third value, between its start and end) reaches its start, its end and the quarter points
+        ''' of its circle within its sweep (as in MaskEngine's Shapes.AddArc: a negative radius runs
+        ''' counterclockwise, the same start and end make a full circle), not its centre.</summary>
         Public Function Bounds(pts As IEnumerable(Of Double())) As Double()
-            Dim r = Function(p As Double()) If(p.Length > 2, Math.Abs(p(2)), 0)
-            Return {pts.Min(Function(p) p(0) - r(p)), pts.Min(Function(p) p(1) - r(p)), pts.Max(Function(p) p(0) + r(p)), pts.Max(Function(p) p(1) + r(p))}
+            Dim l = pts.ToList(), xs As New List(Of Double), ys As New List(Of Double)
+            For i = 0 To l.Count - 1
+                Dim p = l(i), r = If(p.Length > 2, p(2), 0)
+                If r = 0 OrElse i = 0 OrElse i = l.Count - 1 Then
+                    xs.Add(p(0)) : ys.Add(p(1))
+                    Continue For
+                End If
+                Dim a1 = Math.Atan2(l(i - 1)(1) - p(1), l(i - 1)(0) - p(0))
+                Dim sweep = Math.Atan2(l(i + 1)(1) - p(1), l(i + 1)(0) - p(0)) - a1
+                If r < 0 AndAlso sweep <= 0 Then sweep += 2 * Math.PI
+                If r > 0 AndAlso sweep >= 0 Then sweep -= 2 * Math.PI
+                For q = 0 To 3
+                    Dim t = ((q * Math.PI / 2 - a1) * Math.Sign(sweep)) Mod (2 * Math.PI)
+                    If t < 0 Then t += 2 * Math.PI
+                    If t <= Math.Abs(sweep) Then xs.Add(p(0) + Math.Abs(r) * Math.Cos(q * Math.PI / 2)) : ys.Add(p(1) + Math.Abs(r) * Math.Sin(q * Math.PI / 2))
+                Next
+            Next
+            Return {xs.Min(), ys.Min(), xs.Max(), ys.Max()}
         End Function
 
         Public Function BoxesTouch(a As Double(), b As Double()) As Boolean
