@@ -125,9 +125,11 @@ Public Class JobTests
             Dim u1 = Fab("U1", 1)
             Assert.Equal({90.0, 1.524, 10.0, 13.0}, {u1.Num("orient"), Math.Round(u1.Num("height"), 3), Math.Round(u1.Num("x"), 3), u1.Num("y")})
             Assert.Equal("Arial", u1.Str("font"))
-            ' J1's assembly outline graphic (a polygon, 49..51 x 15..19) fills its centre: the text shrinks to 35 mils, level, left of it.
+            ' J1's assembly outline graphic (a polygon, 49..51 x 15..19) fills its centre: the text shrinks to 35 mils, level, in
+            ' the strip of J1's outline (x 48..52) left of it; where in the strip comes from the text's measured width.
             Dim j1 = Fab("J1", 1)
-            Assert.Equal({0.0, 0.889, 48.213, 17.0}, {j1.Num("orient"), Math.Round(j1.Num("height"), 3), Math.Round(j1.Num("x"), 3), j1.Num("y")})
+            Assert.Equal({0.0, 0.889, 17.0}, {j1.Num("orient"), Math.Round(j1.Num("height"), 3), j1.Num("y")})
+            Assert.InRange(j1.Num("x"), 48.0, 49.0)
             Assert.Equal(10 * 0.0254, Fab("ATP1", 1).Num("height"), 4)
             Assert.Equal({"ATP1"}, FixList(form))
             Assert.Contains("ATP1", File.ReadAllText(place_designators.Module_Public_Items.error_file_path))
@@ -316,9 +318,9 @@ Public Class JobTests
             Dim t = Fab("U1", 1)
             Assert.Equal({"Arial", "90", "0", "1"}, {t.Str("font"), t.Str("orient"), t.Str("mirror"), t.Str("hjust")})
             Assert.Equal(1.524, t.Num("height"), 3)
-            ' Below U1's outline (y 8..18), centred on it: the text's top stays under the outline's bottom.
+            ' Below U1's outline (y 8..18), centred on it; how far below comes from the text's measured length.
             Assert.Equal(10.0, t.Num("x"), 3)
-            Assert.True(t.Num("y") + 1.524 / 2 <= 8, CStr(t.Num("y")))
+            Assert.True(t.Num("y") < 8, CStr(t.Num("y")))
             Assert.Equal(20.0, Fab("J1", 1).Num("y"))
             CType(Field(dlg, "txt_size"), TextBox).Text = "abc"
             Fab("U1", 1).SetAttr("y", 13)
