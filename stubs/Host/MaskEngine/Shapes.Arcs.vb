@@ -10,10 +10,7 @@ Namespace MASKENGINEAUTOMATIONCONTROLLERLib
             Dim x1 = CDbl(a.GetValue(0, i - 1)), y1 = CDbl(a.GetValue(1, i - 1))
             Dim cx = CDbl(a.GetValue(0, i)), cy = CDbl(a.GetValue(1, i)), r = CDbl(a.GetValue(2, i))
             Dim x2 = CDbl(a.GetValue(0, i + 1)), y2 = CDbl(a.GetValue(1, i + 1))
-            Dim a1 = Math.Atan2(y1 - cy, x1 - cx)
-            Dim sweep = Math.Atan2(y2 - cy, x2 - cx) - a1
-            If r < 0 AndAlso sweep <= 0 Then sweep += 2 * Math.PI
-            If r > 0 AndAlso sweep >= 0 Then sweep -= 2 * Math.PI
+            Dim arc = StandIn.Geo.ArcSweep({x1, y1}, {cx, cy, r}, {x2, y2}), a1 = arc(0), sweep = arc(1)
             Dim rad = Math.Sqrt((x1 - cx) ^ 2 + (y1 - cy) ^ 2)
             Dim n = Math.Max(2, CInt(Math.Ceiling(Math.Abs(sweep) / (2 * Math.PI) * 64)))
             For k = 1 To n - 1

@@ -51,10 +51,20 @@ Namespace StandIn
             Return res
         End Function
 
+        ''' <summary>Start angle and sweep (radians) of the arc from start round centre (its radius in
+        ''' the third value) to end: a negative radius runs counterclockwise, a positive one clockwise,
+        ''' and the same start and end make a full circle.</summary>
+        Public Function ArcSweep(start As Double(), centre As Double(), [end] As Double()) As Double()
+            Dim a1 = Math.Atan2(start(1) - centre(1), start(0) - centre(0))
+            Dim sweep = Math.Atan2([end](1) - centre(1), [end](0) - centre(0)) - a1
+            If centre(2) < 0 AndAlso sweep <= 0 Then sweep += 2 * Math.PI
+            If centre(2) > 0 AndAlso sweep >= 0 Then sweep -= 2 * Math.PI
+            Return {a1, sweep}
+        End Function
+
         ''' <summary>min x, min y, max x, max y of an outline. An arc (its centre, with the radius in its
         ''' third value, between its start and end) reaches its start, its end and the quarter points
-        ''' of its circle within its sweep (as in MaskEngine's Shapes.AddArc: a negative radius runs
-        ''' counterclockwise, the same start and end make a full circle), not its centre.</summary>
+        ''' of its circle within its sweep (ArcSweep), not its centre.</summary>
         Public Function Bounds(pts As IEnumerable(Of Double())) As Double()
             Dim l = pts.ToList(), xs As New List(Of Double), ys As New List(Of Double)
             For i = 0 To l.Count - 1
@@ -63,10 +73,7 @@ Namespace StandIn
                     xs.Add(p(0)) : ys.Add(p(1))
                     Continue For
                 End If
-                Dim a1 = Math.Atan2(l(i - 1)(1) - p(1), l(i - 1)(0) - p(0))
-                Dim sweep = Math.Atan2(l(i + 1)(1) - p(1), l(i + 1)(0) - p(0)) - a1
-                If r < 0 AndAlso sweep <= 0 Then sweep += 2 * Math.PI
-                If r > 0 AndAlso sweep >= 0 Then sweep -= 2 * Math.PI
+                Dim arc = ArcSweep(l(i - 1), p, l(i + 1)), a1 = arc(0), sweep = arc(1)
                 For q = 0 To 3
                     Dim t = ((q * Math.PI / 2 - a1) * Math.Sign(sweep)) Mod (2 * Math.PI)
                     If t < 0 Then t += 2 * Math.PI
