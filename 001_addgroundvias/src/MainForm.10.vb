@@ -214,12 +214,12 @@ descending_order:
 
         Do
 
-            Do Until compare_strings(alist(f)(idx), q, "down")
+            Do While compare_strings(alist(f)(idx), q, "up")
 
                 f += 1
             Loop
 
-            Do While compare_strings(alist(l)(idx), q, "up")
+            Do Until compare_strings(alist(l)(idx), q, "down")
 
                 l -= 1
             Loop
@@ -246,12 +246,12 @@ ascending_order:
 
         Do
 
-            Do While compare_strings(alist(f)(idx), q, "up")
+            Do Until compare_strings(alist(f)(idx), q, "down")
 
                 f += 1
             Loop
 
-            Do Until compare_strings(alist(l)(idx), q, "down")
+            Do While compare_strings(alist(l)(idx), q, "up")
 
                 l -= 1
             Loop
@@ -312,11 +312,11 @@ ascending_order:
         Dim y As Integer
         Dim z As Integer
 
-        ' UBound - 1 leaves the last segment out of the comparison. For "NET12A" versus "NET12B",
-        ' z is 1, so the loop ends without finding a difference and the result is True. Names with
-        ' no digits give z = -1, so the loop never runs.
-        x = UBound(net_segs_1) - 1
-        y = UBound(net_segs_2) - 1
+        ' UBound takes the last segment into the comparison too. For "NET12A" versus "NET12B",
+        ' z is 2, so "A" and "B" are compared. Names with no digits give z = 0, so their single
+        ' segments are compared.
+        x = UBound(net_segs_1)
+        y = UBound(net_segs_2)
 
         If x < y Then
             z = x
@@ -730,6 +730,7 @@ ascending_order:
 
         sb = New StringBuilder
         sb.Length = 0
+        If txt_via_diameter.Text = "" Then Exit Sub
         sb.Append(txt_via_diameter.Text)
 
         ' A rejected keystroke is undone by cutting the last character. Assigning Text raises this
@@ -771,6 +772,7 @@ ascending_order:
         End If
 
         txt_trace_width.Select(txt_trace_width.Text.Length, 0)
+        If txt_trace_width.Text = "" Then Exit Sub
 
         Dim trw As Double
 
@@ -821,6 +823,7 @@ ascending_order:
         End If
 
         txt_trace_plane_gap.Select(txt_trace_plane_gap.Text.Length, 0)
+        If txt_trace_plane_gap.Text = "" Then Exit Sub
 
         Dim trw As Double
 
@@ -865,6 +868,7 @@ ascending_order:
         End If
 
         txt_x.Select(txt_x.Text.Length, 0)
+        If txt_x.Text = "" Then Exit Sub
 
         ' The spacing is stored as typed. No unit conversion is applied.
         via_spacing_long = CDbl(txt_x.Text)
@@ -898,6 +902,7 @@ ascending_order:
         End If
 
         txt_y.Select(txt_y.Text.Length, 0)
+        If txt_y.Text = "" Then Exit Sub
 
         via_spacing_wide = CDbl(txt_y.Text)
 
@@ -1045,6 +1050,9 @@ ascending_order:
         Catch ex As Exception
             ' Any error rolls back all vias added in this run.
             doc.TransactionEnd(False)
+            lbl_status.Text = "Adding stitching vias failed: " & ex.Message
+            Application.DoEvents()
+            Exit Sub
 
         End Try
 
