@@ -38,6 +38,7 @@ Partial Public Class MainForm
             txt_add_plane_obstruct_to_trace.Text = value_holder.ToString
         End If
         txt_add_plane_obstruct_to_trace.Select(txt_add_plane_obstruct_to_trace.Text.Length, 0)
+        If txt_add_plane_obstruct_to_trace.Text = "" Then Exit Sub
         ' Values above 1.0 select the first units entry and values of 1.0 or less select the
         ' third, so 2.5 picks index 0 and 0.8 picks index 2.
         If CDbl(txt_add_plane_obstruct_to_trace.Text) > 1.0 Then
@@ -85,10 +86,10 @@ Partial Public Class MainForm
             ' Only the first pad collection of the padstack is searched.
             pads = padstack(0)
 
+            via_pad_dia = 0
             For Each pad As Object In pads
                 ' Only circular pads on layer 1 set the diameter, and the last circle found wins.
-                ' If none is found, via_pad_dia keeps the previous via's value, or 0 for the first
-                ' via.
+                ' If none is found, the via is skipped.
                 If pad.Layer = 1 Then
                     geometries = pad.Geometries
                     For Each geometry In geometries
@@ -100,6 +101,7 @@ Partial Public Class MainForm
                     Next
                 End If
             Next
+            If via_pad_dia = 0 Then Continue For
 
             Dim poly_min_x, poly_max_x, poly_min_y, poly_max_y As Double
             Dim pick_items As Object, item As Object
@@ -208,6 +210,7 @@ Partial Public Class MainForm
         Dim x_list(0 To 3) As Double
         Dim side_adjust As Double
         Dim via_pad_dia As Double
+        Dim failed_vias As Integer
 
 
         'this crap gets the extents of the board outline
@@ -246,6 +249,7 @@ Partial Public Class MainForm
             padstack = my_via.CurrentPadstack
             pads = padstack(0)
 
+            via_pad_dia = 0
             For Each pad As Object In pads
                 If pad.Layer = 1 Then
                     geometries = pad.Geometries
@@ -256,6 +260,10 @@ Partial Public Class MainForm
                     Next
                 End If
             Next
+            If via_pad_dia = 0 Then
+                failed_vias += 1
+                Continue For
+            End If
 
             'figure out which side is closest to the edge of the board
             '0 = left
@@ -321,8 +329,12 @@ Partial Public Class MainForm
                     trace = doc.PutTrace(4, net_test, via_pad_dia, 2, value_holder)
 
                     doc.TransactionEnd(True)
+                Else
+                    failed_vias += 1
                 End If
             Catch ex As Exception
+                failed_vias += 1
+                Debug.Print("add trace to via failed: " & ex.Message)
                 doc.TransactionEnd(False)
             End Try
 
@@ -330,7 +342,11 @@ Partial Public Class MainForm
         Next 'each via
 
         ' Set once after all vias, whether or not some transactions were rolled back.
-        lbl_status.Text = "Done with add traces to vias"
+        If failed_vias > 0 Then
+            lbl_status.Text = "Done with add traces to vias, " & failed_vias & " via(s) not traced"
+        Else
+            lbl_status.Text = "Done with add traces to vias"
+        End If
 
     End Sub
     Sub Cbo_trace_plane_gap_unitsSelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbo_trace_plane_gap_units.SelectedIndexChanged

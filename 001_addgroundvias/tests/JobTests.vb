@@ -135,6 +135,9 @@ Public Class JobTests
     <Fact>
     Public Sub PlaneObstruct_AroundSelectedNetsOrAsksForATrace()
         Using form = Start(), w As New ModalWatcher
+            Ctl(form, "txt_add_plane_obstruct_to_trace").Text = ""
+            Ctl(form, "txt_add_plane_obstruct_to_trace").Text = "a"
+            Assert.Equal("", Ctl(form, "txt_add_plane_obstruct_to_trace").Text)
             Ctl(form, "txt_add_plane_obstruct_to_trace").Text = "0.5"
             Run(form, "Cmd_add_plane_obstruct_to_traceClick", form, EventArgs.Empty)
             Dim obs = StandIn.Design.Current.OfKind("obstruct").ToList()
