@@ -90,6 +90,7 @@ Partial Public Class MainForm
 			Application.DoEvents()
 			
 			If get_via_properties() = False Then		'Collect all via properties for later use.
+				app.UnlockServer(True)
 				GoTo stop_forms
 			End If
 			
