@@ -126,15 +126,14 @@ Partial Public Class MainForm
         Debug.Print("ovs is " & i)
         mskout.Oversize(-i, MASKENGINEAUTOMATIONCONTROLLERLib.EMaskEngineOversizeType.emeOversizeTypeRound, EMaskEngineUnit.emeUnitCurrent)
 
-        ' If the shrunk border splits into more than one shape, only the last shape's points
-        ' remain in lyrary to be walked.
+        ' If the shrunk border splits into more than one shape, each shape's points are loaded
+        ' into lyrary and walked in turn.
+        ptx.Clear()
         For Each shp In mskout.Shapes
             lyrary = shp(EMaskEngineUnit.emeUnitCurrent)
-        Next
 
         path_length = 0
 
-        ptx.Clear()
         For j = 0 To UBound(lyrary, 2)
 
 
@@ -311,6 +310,8 @@ Partial Public Class MainForm
 
         Next
 
+        Next
+
         net = doc.FindNet(cbo_ground_plane_net.Text)
         Debug.Print("about to place the vias")
         For j = 0 To ptx.Count - 1
@@ -333,6 +334,7 @@ Partial Public Class MainForm
                     End If
                     doc.TransactionEnd(True)
                 Catch ex As Exception
+                    doc.TransactionEnd(False)
                     Continue For
                 End Try
 
