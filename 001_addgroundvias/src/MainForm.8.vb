@@ -40,11 +40,21 @@ Partial Public Class MainForm
                 ' first), then one for each consecutive pair. Each loop is built only from the
                 ' loop before it.
                 nptloc = get_new_multiloop_point(last_pt, first_pt)
+                If Double.IsNaN(nptloc.x) Or Double.IsNaN(nptloc.y) Then
+                    MessageBox.Show(Me, "Lengthwise Via Separation (x) is too small for the nested loops. Reset it then try again",
+                    "Bad input", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Return Nothing
+                End If
                 newvl2.Add(nptloc)
                 For z As Integer = 0 To newvl.Count - 2
                     last_pt = newvl.Item(z)
                     first_pt = newvl.Item(z + 1)
                     nptloc = get_new_multiloop_point(last_pt, first_pt)
+                    If Double.IsNaN(nptloc.x) Or Double.IsNaN(nptloc.y) Then
+                        MessageBox.Show(Me, "Lengthwise Via Separation (x) is too small for the nested loops. Reset it then try again",
+                        "Bad input", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Return Nothing
+                    End If
                     newvl2.Add(nptloc)
                 Next
                 new_vl_list.Add(newvl2)
@@ -146,7 +156,7 @@ Partial Public Class MainForm
                         Next
                         r1 = 100000000000.0#
                         For Each p2 In via_locs
-                            If p2.x <> p3.x And p2.y <> p3.y Then
+                            If p2.x <> p3.x Or p2.y <> p3.y Then
                                 dist = public_items.get_distance_between_points(p, p2)
                                 If dist < r1 Then
                                     r1 = dist
