@@ -324,6 +324,7 @@ Partial Public Class MainForm
             MsgBox("unable to load padstack editor.  Aborting.")
         End If
 
+        If ps_editor IsNot Nothing Then ps_editor.Quit()
         ps_editor = doc.PadstackEditor
         ps_db = ps_editor.ActiveDatabase
         If ps_db Is Nothing Then
@@ -512,7 +513,7 @@ Partial Public Class MainForm
         ' restored.
         If Me.TopMost = True Then Me.TopMost = False
         property_str = InputBox("What property would you like to add?", "", "")
-        Call set_new_via_property(property_str)
+        If property_str <> "" Then Call set_new_via_property(property_str)
         Me.TopMost = original_state
     End Sub
 

@@ -166,7 +166,7 @@ Public Class JobTests
     End Sub
 
     ''' <summary>New property (saved), added to the selected via, selected and deleted after two Yes; a
-    ''' cancelled (empty) name gets its warning when new vias are tagged.</summary>
+    ''' cancelled (empty) name keeps that property, so new vias are tagged with it.</summary>
     <Fact>
     Public Sub ViaProperties_NewAddSelectDeleteAndEmptyName()
         Using form = Start(), w As New ModalWatcher
@@ -187,7 +187,7 @@ Public Class JobTests
             Ctl(form, "chk_add_via_property").Checked = True
             SelectOnly("pin", Function(p) p.Str("comp") = "U1" AndAlso p.Str("name") = "2")
             Run(form, "cmd_add_vias_to_pad_Click", form, EventArgs.Empty)
-            Assert.Contains("property value is empty", w.Messages.Last())
+            Assert.Equal({"True"}, d.OfKind("via").Skip(2).Select(Function(v) v.Props("GND_STITCH")).Distinct())
         End Using
     End Sub
 
