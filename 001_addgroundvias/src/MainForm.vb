@@ -112,7 +112,7 @@ Partial Public Class MainForm
     Private Declare Function GetWindowText Lib "user32" Alias "GetWindowTextA" (ByVal hwnd As Integer, ByVal lpWindowText As String, ByVal cch As Integer) As Int32
 
     'Sets the foreground window to whatever is specified
-    Private Declare Function SetForegroundWindow Lib "user32" Alias "SetForegroundWindow" (ByVal hwnd As Long) As IntPtr
+    Private Declare Function SetForegroundWindow Lib "user32" Alias "SetForegroundWindow" (ByVal hwnd As IntPtr) As IntPtr
 
     ''' <summary>
     ''' For a window owned by another thread, SetFocus does not move focus; SetForegroundWindow is
