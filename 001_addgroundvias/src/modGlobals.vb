@@ -317,10 +317,13 @@ Module public_items
 
         Dim f As Double = get_angle(p0.x, p0.y, sd.x, sd.y)
 
-        ' a falls between -360 and 360. Negative or above 180 puts sd on the clockwise side (-1),
+        ' a falls between -180 and 360. Negative or above 180 puts sd on the clockwise side (-1),
         ' anything else on the counterclockwise side (1). Exactly 0 or 180 leaves offset_dir at
         ' its previous value.
         Dim a As Double = f - seg_angle
+        If a < -180 Then
+            a += 360
+        End If
 
         Select Case a
             Case Is < 0
@@ -376,14 +379,14 @@ Module public_items
         new_seg_pt0.y = (seg_ptary(1, 0))
         new_seg_pt1.x = (seg_ptary(0, 1))
         new_seg_pt1.y = (seg_ptary(1, 1))
-        Dim new_segment_length As Double = get_distance_between_points(new_seg_pt0, new_seg_pt1)
+        Dim new_segment_length As Double = get_distance_between_points(st, new_seg_pt1)
 
-        Dim x = pks * offset * 2 + (pks * plateau_dist) + ((2 * remnant)) + (plateau_dist)
+        Dim x = pks * offset * 2 + (pks * plateau_dist * 2) + ((2 * remnant * offset)) + (plateau_dist)
         ' Peaks are dropped one at a time until the estimated footprint fits the segment length.
         ' If not even zero peaks fit, the message is shown and the trace is left unchanged.
         Do While x > new_segment_length And pks > 0
             pks -= 1
-            x = pks * offset * 2 + (pks * plateau_dist * 2) + ((2 * remnant)) + (plateau_dist)
+            x = pks * offset * 2 + (pks * plateau_dist * 2) + ((2 * remnant * offset)) + (plateau_dist)
         Loop
         If pks = 0 And x > new_segment_length Then
             Dim idx2 As String = "That segment is not long enough to add all the squiggles. Try another."
