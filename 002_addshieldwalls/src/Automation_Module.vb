@@ -630,7 +630,11 @@ dispMsg:
             End If
         Next
 
-        ' Reached when a later section sorts after, or when every compared section matched.
+        ' When every compared section matched, the string with fewer sections sorts before.
+        If i > min AndAlso lenp < lenq Then Return False
+
+        ' Reached when a later section sorts after, or when every compared section matched and s1
+        ' has at least as many sections as s2.
         Return True
 
     End Function
