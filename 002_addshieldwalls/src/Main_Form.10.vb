@@ -141,9 +141,10 @@ Partial Public Class Main_Form
 
         Catch Ex As Exception
 
-            ' The catch also ends the transaction with True. Shapes deleted before the error stay
-            ' deleted, and the exception is not reported.
-            doc.TransactionEnd(True)
+            ' The catch ends the transaction with False. Shapes deleted before the error are
+            ' restored, and the exception is reported.
+            doc.TransactionEnd(False)
+            MsgBox("Combining conductive shapes on the top layer failed: " & Ex.Message)
 
         End Try
 
@@ -207,7 +208,8 @@ Partial Public Class Main_Form
 
         Catch Ex As Exception
 
-            doc.TransactionEnd(True)
+            doc.TransactionEnd(False)
+            MsgBox("Combining conductive shapes on the bottom layer failed: " & Ex.Message)
 
         End Try
 
@@ -275,7 +277,8 @@ Partial Public Class Main_Form
 
         Catch Ex As Exception
 
-            doc.TransactionEnd(True)
+            doc.TransactionEnd(False)
+            MsgBox("Combining Solder Mask shapes on the top layer failed: " & Ex.Message)
 
         End Try
 
@@ -335,7 +338,8 @@ Partial Public Class Main_Form
 
         Catch Ex As Exception
 
-            doc.TransactionEnd(True)
+            doc.TransactionEnd(False)
+            MsgBox("Combining Solder Mask shapes on the bottom layer failed: " & Ex.Message)
 
         End Try
 
@@ -400,7 +404,8 @@ Partial Public Class Main_Form
 
         Catch Ex As Exception
 
-            doc.TransactionEnd(True)
+            doc.TransactionEnd(False)
+            MsgBox("Combining Placement Obstructs on the top layer failed: " & Ex.Message)
 
         End Try
 
@@ -461,7 +466,8 @@ Partial Public Class Main_Form
 
         Catch Ex As Exception
 
-            doc.TransactionEnd(True)
+            doc.TransactionEnd(False)
+            MsgBox("Combining Placement Obstructs on the bottom layer failed: " & Ex.Message)
 
         End Try
 
