@@ -11,11 +11,14 @@ Partial Public Class Main_Form
         Dim current_ul As MGCPCB.UserLayer
         current_ul = doc.FindUserLayer(rf_walls_output_userlayer)
         ' The layer is looked up again after creation so that current_ul holds the document's
-        ' layer object; the loop exits only once FindUserLayer returns one.
-        While current_ul Is Nothing
+        ' layer object; nothing is drawn if FindUserLayer still returns none.
+        If current_ul Is Nothing Then
             CreateUserLayer(rf_walls_output_userlayer)
             current_ul = doc.FindUserLayer(rf_walls_output_userlayer)
-        End While
+        End If
+        If current_ul Is Nothing Then
+            Exit Sub
+        End If
 
         ' Walls from an earlier run are cleared first, so repeated runs replace the output instead
         ' of stacking copies on the layer.
@@ -57,9 +60,10 @@ Partial Public Class Main_Form
                 doc.TransactionEnd(True)
             End If
         Catch ex As Exception
-            ' A failure part way through still commits, so any walls drawn before the exception
-            ' stay in the design.
-            doc.TransactionEnd(True)
+            ' A failure part way through is rolled back, so no partial walls stay in the design,
+            ' and the failure is reported.
+            doc.TransactionEnd(False)
+            MsgBox("Drawing the shield walls failed: " & ex.Message)
         End Try
 
     End Sub
@@ -147,6 +151,7 @@ Partial Public Class Main_Form
                 ' Only user layers listed in the output combo box are searched. SHIELDS objects on
                 ' any other user layer are left in place.
                 For Each current_gfx_id In cbo_rf_walls_output_userlayer.Items
+                    Try
                     user_layer_gfxs = doc.UserLayerGfxs(MGCPCB.EPcbSelectionType.epcbSelectAll, current_gfx_id, True)
                     pb_status.Maximum = user_layer_gfxs.Count
                     current_gfx_count = 1
@@ -165,6 +170,10 @@ Partial Public Class Main_Form
                     ' The bar is reset for each layer because Maximum is replaced with the next
                     ' layer's count.
                     pb_status.Value = 0
+                    Catch layer_ex As Exception
+                        Debug.Print(vbTab + "could not clear user layer " + current_gfx_id + ": " + layer_ex.Message)
+                        pb_status.Value = 0
+                    End Try
                 Next current_gfx_id
                 doc.TransactionEnd(True)
             End If
