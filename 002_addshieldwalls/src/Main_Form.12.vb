@@ -19,7 +19,7 @@ Partial Public Class Main_Form
 
         ul_1 = doc.FindUserLayer("a22")
         ufgs = doc.UserLayerGfxs(EPcbSelectionType.epcbSelectSelected, "*", True)
-        If ufgs.Count > 2 Then
+        If ufgs.Count <> 2 Then
             MsgBox("You have selected too many objects.  Select only 2 lines that touch each other at one point.")
             Exit Sub
         End If
@@ -375,13 +375,13 @@ Partial Public Class Main_Form
 
         ln1.set_x2y2()
         Dim temp As Double
-        ' This rotates the vector by 90 degrees. It is x long, so scaling by y/x makes it the half
-        ' chord, and its two signs give the points on either side.
-        temp = ln1.vect.x
-        ln1.vect.x = -ln1.vect.y
+        ' This is the centre-to-centre vector rotated by 90 degrees. It is d long, so scaling by y/d
+        ' makes it the half chord, and its two signs give the points on either side.
+        temp = arc2.cx - arc1.cx
+        ln1.vect.x = -(arc2.cy - arc1.cy)
         ln1.vect.y = temp
 
-        dp = y / x
+        dp = y / d
         ln1.vect.x = ln1.vect.x * dp
         ln1.vect.y = ln1.vect.y * dp
         ln1.set_x2y2()
@@ -542,7 +542,7 @@ Partial Public Class Main_Form
 
                         If Not arc_ptary Is Nothing Then
                             temppath.Add(add_n(ptary, i))
-                            For q As Integer = 0 To 2
+                            For q As Integer = 0 To 1
                                 temppath.Add(arc_ptary(0, q) & vbTab & arc_ptary(1, q) & vbTab & arc_ptary(2, q))
                             Next
                             ' This is the same in-place write. Column i+1 becomes the fillet's end
