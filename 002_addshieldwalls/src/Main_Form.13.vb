@@ -59,13 +59,15 @@ Partial Public Class Main_Form
             For i = 1 To UBound(ptary, 2) - 1
 
                 ' The flag tested is on point i+1, so corner i is copied unrounded as well. Points
-                ' i, i+1 and i+2 are copied, and after the decrement below and Next, i lands on
-                ' i+3. The For limit is fixed when the loop starts, so i can go past it here.
+                ' i, i+1 and i+2 are copied, stopping at the last point, and after the decrement
+                ' below and Next, i lands on the point after the last one copied. The For limit is
+                ' fixed when the loop starts, so i can go past it here.
                 If Not ptary(2, i + 1) = 0 Then
                     'copied code
                     j = UBound(ptary1, 2) + 1
 
                     For k = 0 To 2 'use this as a counter so we know when to stop readding this point to the array
+                        If i > UBound(ptary, 2) Then Exit For
 
                         ' ReDim Preserve can only grow the last dimension, which is why points are
                         ' columns and x, y and the flag are rows.
@@ -190,6 +192,7 @@ Partial Public Class Main_Form
                     j = UBound(ptary1, 2) + 1
 
                     For k = 0 To 2 'use this as a counter so we know when to stop readding this point to the array
+                        If i > UBound(ptary, 2) Then Exit For
 
                         ReDim Preserve ptary1(2, j)
                         ptary1(0, j) = ptary(0, i)
