@@ -108,9 +108,12 @@ Partial Public Class Main_Form
             If UBound(ord_pt_ary, 2) >= idx_circle + 2 AndAlso Not (ord_pt_ary(2, idx_circle + 1) = 0) Then
                 ' Go straight to the preceding segment when the point after the nearest vertex has
                 ' a nonzero third value. If instead the point before it has a nonzero third value,
-                ' the empty branch below lets control fall through to the following segment.
+                ' the branch below lets control fall through to the following segment. A start or
+                ' end point has no straight segment on that side, so the graphic is left as it is.
+                If idx_circle = 0 Then GoTo next_iteration
                 GoTo use_preceding_segment
             ElseIf idx_circle >= 2 AndAlso Not (ord_pt_ary(2, idx_circle - 1) = 0) Then
+                If idx_circle = UBound(ord_pt_ary, 2) Then GoTo next_iteration
             ElseIf idx_circle = 0 Then
                 ' at the start point
                 Debug.Print("going to use following segment because ixd is the start point.")
@@ -407,7 +410,8 @@ next_iteration:
                 doc.TransactionEnd(True)
             End If
         Catch ex As Exception
-            doc.TransactionEnd(True)
+            MsgBox(ex.Message)
+            doc.TransactionEnd(False)
         End Try
 
     End Sub
