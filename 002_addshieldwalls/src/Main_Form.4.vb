@@ -122,10 +122,15 @@ Partial Public Class Main_Form
 
 
                 Dim ul As UserLayer = doc.FindUserLayer(rf_walls_output_userlayer)
-                ' This loop only exits once a name resolves to a user layer.
+                ' This loop exits once a name resolves to a user layer, or when the prompt is left empty.
                 While ul Is Nothing
                     Dim new_layer_name As String = rf_walls_output_userlayer
                     new_layer_name = InputBox(new_layer_name & " is not a valid userlayer.  Please enter the name of a valid userlayer.", "We need a userlayer to proceed . . .")
+                    If String.IsNullOrEmpty(new_layer_name) Then
+                        lbl_status.Text = "No userlayer given."
+                        System.Windows.Forms.Application.DoEvents()
+                        Exit Sub
+                    End If
                     ul = doc.FindUserLayer(new_layer_name)
                 End While
 
