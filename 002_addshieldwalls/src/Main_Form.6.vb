@@ -456,7 +456,7 @@ skip_1:
                     Dim cir(2, 2) As Object
                     boss_radius = txt_screw_mount_boss_diameter.Text / 2
                     cir = app.Utility.CreateCircleXYR(pts(0, 1), pts(1, 1), boss_radius)
-                    conductive_traces_mask.Shapes.AddByPointsArray(UBound(pts, 2) + 1, cir)
+                    conductive_traces_mask.Shapes.AddByPointsArray(UBound(cir, 2) + 1, cir)
                 End If
 
             Next
@@ -641,7 +641,7 @@ skip_1:
                                             End If
 
                                         Catch ex As Exception
-                                            Record.AppendLine(via(EPcbUnit.epcbUnitCurrent) & vbTab & via.PositionY(EPcbUnit.epcbUnitCurrent))
+                                            Record.AppendLine(via.PositionX(EPcbUnit.epcbUnitCurrent) & vbTab & via.PositionY(EPcbUnit.epcbUnitCurrent))
                                         End Try
 
                                         pad_mask.Oversize(vclear_rule, EMaskEngineOversizeType.emeOversizeTypeRound, EMaskEngineUnit.emeUnitCurrent)
@@ -682,8 +682,8 @@ skip_1:
             brd_extrema = brd_outline.Extrema
             ' Half of the board's extent difference is used as margin on every side. For example,
             ' 100 gives a rectangle 50 larger all around.
-            margin = (brd_extrema.MaxX(EPcbUnit.epcbUnitCurrent) - brd_extrema(EPcbUnit.epcbUnitCurrent)) / 2
-            min_x = brd_extrema(EPcbUnit.epcbUnitCurrent) - margin
+            margin = (brd_extrema.MaxX(EPcbUnit.epcbUnitCurrent) - brd_extrema.MinX(EPcbUnit.epcbUnitCurrent)) / 2
+            min_x = brd_extrema.MinX(EPcbUnit.epcbUnitCurrent) - margin
             min_y = brd_extrema.MinY(EPcbUnit.epcbUnitCurrent) - margin
             max_x = brd_extrema.MaxX(EPcbUnit.epcbUnitCurrent) + margin
             max_y = brd_extrema.MaxY(EPcbUnit.epcbUnitCurrent) + margin
