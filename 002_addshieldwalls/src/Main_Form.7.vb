@@ -17,6 +17,7 @@ Partial Public Class Main_Form
     ''' later phases run and keeps the earlier phases' cutouts.
     ''' </summary>
     Sub clear_mask_double_take(clear_mask As Mask)
+        Dim clear_failed As Boolean = False
 
         lbl_status.Text = "Clearing Solder Mask . . ."
         ' DoEvents lets the label repaint while the UI thread is busy with the long loop below.
@@ -65,9 +66,11 @@ Partial Public Class Main_Form
                 doc.TransactionEnd(True)
             End If
         Catch ex As Exception
-            ' An exception ends the transaction with the same True argument as success, so cutouts
-            ' applied before the failure stay in the document.
-            doc.TransactionEnd(True)
+            ' An exception ends the transaction with False, so cutouts applied in this phase before
+            ' the failure are discarded.
+            doc.TransactionEnd(False)
+            clear_failed = True
+            System.Windows.Forms.MessageBox.Show("Clearing Solder Mask failed: " & ex.Message)
         End Try
 
         lbl_status.Text = "Clearing Conductive Areas . . ."
@@ -106,7 +109,9 @@ Partial Public Class Main_Form
                 doc.TransactionEnd(True)
             End If
         Catch ex As Exception
-            doc.TransactionEnd(True)
+            doc.TransactionEnd(False)
+            clear_failed = True
+            System.Windows.Forms.MessageBox.Show("Clearing Conductive Areas failed: " & ex.Message)
         End Try
 
         lbl_status.Text = "Clearing User Layer Shield objects . . ."
@@ -146,7 +151,9 @@ Partial Public Class Main_Form
                 doc.TransactionEnd(True)
             End If
         Catch ex As Exception
-            doc.TransactionEnd(True)
+            doc.TransactionEnd(False)
+            clear_failed = True
+            System.Windows.Forms.MessageBox.Show("Clearing User Layer Shield objects failed: " & ex.Message)
         End Try
 
         lbl_status.Text = "Clearing Placement Obstructs . . ."
@@ -185,12 +192,18 @@ Partial Public Class Main_Form
                 doc.TransactionEnd(True)
             End If
         Catch ex As Exception
-            doc.TransactionEnd(True)
+            doc.TransactionEnd(False)
+            clear_failed = True
+            System.Windows.Forms.MessageBox.Show("Clearing Placement Obstructs failed: " & ex.Message)
         End Try
 
         Debug.Print("Done clearing.")
 
-        lbl_status.Text = "Done clearing shield objects."
+        If clear_failed Then
+            lbl_status.Text = "Clearing shield objects finished with errors."
+        Else
+            lbl_status.Text = "Done clearing shield objects."
+        End If
         System.Windows.Forms.Application.DoEvents()
 
     End Sub
