@@ -176,6 +176,7 @@ Partial Public Class Main_Form
                 ' The text boxes are converted to numbers implicitly, so non-numeric text throws
                 ' here. Example: a diameter of 5 and a clearance of 0.5 give a radius of 3.
                 points = app.Utility.CreateCircleXYR(points(0, 1), points(1, 1), (txt_screw_mount_boss_diameter.Text / 2) + txt_cutout_to_sm_clearance.Text)
+                points_count = UBound(points, 2) + 1
                 msk_board.Shapes.AddByPointsArray(points_count, points, True, EMaskEngineUnit.emeUnitCurrent)
                 msk_rb.Shapes.AddByPointsArray(points_count, points, True, EMaskEngineUnit.emeUnitCurrent)
             Else
@@ -295,6 +296,7 @@ Partial Public Class Main_Form
 
         ' If the transaction cannot start, nothing is placed and no message is shown.
         If doc.TransactionStart(EPcbDRCMode.epcbDRCModeNone) Then
+          Try
             Select Case shield_side
                 Case 0
                     For Each external_wall_shape In mask.Shapes
@@ -344,6 +346,10 @@ Partial Public Class Main_Form
             End Select
             ' Commits every area, obstruct and cutout as one transaction.
             doc.TransactionEnd(True)
+          Catch
+            doc.TransactionEnd(False)
+            Throw
+          End Try
         End If
 
     End Sub
