@@ -20,6 +20,7 @@ Partial Public Class Main_Form
         ' Edits run only if the transaction opens, with rule checking off so placing graphics
         ' triggers no checks.
         If doc.TransactionStart(EPcbDRCMode.epcbDRCModeNone) Then
+            Try
             ' Any value other than 0 or 1 places nothing, but the transaction is still closed.
             Select Case shield_side
                 Case 0 ' top layer
@@ -37,7 +38,7 @@ Partial Public Class Main_Form
                     ' graphic last placed.
                     For Each s In mask.Shapes
                         pout = s.Polygons(EMaskEngineUnit.emeUnitCurrent)
-                        If s.Solid = False Then
+                        If s.Solid = False AndAlso pnp IsNot Nothing Then
                             pnp.Geometry.PutCutout(pout, EPcbUnit.epcbUnitCurrent)
                         End If
                     Next
@@ -52,11 +53,15 @@ Partial Public Class Main_Form
                     Next
                     For Each s In mask.Shapes
                         pout = s.Polygons(EMaskEngineUnit.emeUnitCurrent)
-                        If s.Solid = False Then pnp.Geometry.PutCutout(pout, EPcbUnit.epcbUnitCurrent)
+                        If s.Solid = False AndAlso pnp IsNot Nothing Then pnp.Geometry.PutCutout(pout, EPcbUnit.epcbUnitCurrent)
                     Next
             End Select
             ' True commits all placements and cutouts together.
             doc.TransactionEnd(True)
+            Catch
+                doc.TransactionEnd(False)
+                Throw
+            End Try
         End If
     End Sub
 
