@@ -7,6 +7,8 @@ Imports System.Threading
 
 Public Class frm_get_hole_name
 
+    Private status_form As Main_Form
+
     Public Sub New()
         MyBase.New()
 
@@ -71,6 +73,7 @@ Public Class frm_get_hole_name
             msgstr = msgstr & vbCrLf & vbCrLf
             msgstr = msgstr & "Please do so."
             MsgBox(msgstr)
+            doc.CurrentUnit = old_unit
         Else
             hole_name = cbo_holes.Text ' set the drillname
             hole = doc.PutHole(cbo_holes.Text)
@@ -87,17 +90,17 @@ Public Class frm_get_hole_name
             ' The contour work runs on its own thread while this form closes, in the original
             ' unit. add_edge_contours sets mils itself rather than relying on the unit here.
             doc.CurrentUnit = old_unit
+            status_form = My.Forms.Main_Form
             t1.Start()
         End If
 
-        ' reset to original unit and close form upon exit
-        doc.CurrentUnit = old_unit
+        ' bring the main form forward and close form upon exit
         My.Forms.Main_Form.TopMost = True
         Me.Close()
     End Sub
 
     Public Sub add_edge_contours()
-        My.Forms.Main_Form.lbl_status.Text = "Add Board Outline Contours in progress . . . "
+        status_form.Invoke(New MethodInvoker(Sub() status_form.lbl_status.Text = "Add Board Outline Contours in progress . . . "))
         System.Windows.Forms.Application.DoEvents()
 
         Dim contour_arr1_us As Integer
