@@ -31,11 +31,12 @@ Public Class StartTests
         Dim app As New MGCPCB.Application
         SetGlobal(Prog, "CadAutomation", "CadApplication", app)
         SetGlobal(Prog, "CadAutomation", "ActiveDocument", app.ActiveDocument)
-        ' The connect leaves the host's home folder (its Font folder holds the .fon stroke fonts).
-        Dim home = Path.Combine(Path.GetTempPath(), "sddhome_" & Guid.NewGuid().ToString("N"))
+        ' The connect leaves the host's home folder (its Font folder holds the .fon stroke fonts),
+        ' the Project folder of the host's launch path.
+        Dim home = Path.Combine(Path.GetTempPath(), "sddhome_" & Guid.NewGuid().ToString("N"), "Project")
         Directory.CreateDirectory(Path.Combine(home, "Font"))
         File.WriteAllText(Path.Combine(home, "Font", "romans.fon"), "")
-        SetGlobal(Prog, "Module_Public_Items", "sdd_home", home)
+        Prog.GetTypes().First(Function(t) t.Name = "CadAutomation").GetMethod("SetHomeFromPath").Invoke(Nothing, {Path.Combine(home, "DXP.exe")})
         ' The program reads support_files\config.txt beside the running program (Application.StartupPath).
         Dim support = Path.Combine(Application.StartupPath, "support_files")
         Dim made = Not Directory.Exists(support)

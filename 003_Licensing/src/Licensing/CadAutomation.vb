@@ -138,7 +138,8 @@ Module CadAutomation
     Public Sub SetHomeFromPath(ByVal path As String)
         Dim position As Integer
         'Pass in REG value like this: C:\Program Files\...\designentry\Bin\Project\DXP.exe
-        position = InStrRev(path, "Project") + 8
+        position = InStrRev(path, "Project")
+        If position > 0 Then position = Math.Min(position + 7, path.Length)
         place_designators.Module_Public_Items.sdd_home = path.Substring(0, position)
     End Sub
     ''' <summary>
