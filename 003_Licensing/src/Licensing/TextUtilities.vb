@@ -140,7 +140,8 @@ Friend Class TextUtilities
     psi.UseShellExecute = True
     psi.Verb = ResourceStrings.DecodeString(37372)
     psi.WindowStyle = System.Diagnostics.ProcessWindowStyle.Maximized
-    Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
+    Using p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
+    End Using
   End Sub
 
   Friend Shared Function IsNullOrEmpty(ByVal values As System.Array) As Boolean
