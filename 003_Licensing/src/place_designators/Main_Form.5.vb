@@ -262,7 +262,7 @@ Partial Public Class Main_Form
                 ElapsedTime = _timer.Elapsed 'TIMER TIME SPAN
                 Dim secs, secs_per_comp As Double
                 ' For example, 1 min 5 s 500 ms gives 65.5 seconds.
-                secs = (((ElapsedTime.Minutes * 60) + ElapsedTime.Seconds) + (ElapsedTime.Milliseconds / 1000))
+                secs = ElapsedTime.TotalSeconds
                 secs_per_comp = Math.Round(((secs / comp_cnt)), 2)
 
                 status_value = "Processing component # " & CStr(comp_cnt) & " of " & CStr(orig_comp_count) & ". Components needing attention = " & CStr(need_to_fix.Count) & ". Time per completed component = " & CStr(secs_per_comp) & ResourceStrings.DecodeString(14889)
