@@ -541,8 +541,8 @@ Partial Public Class Main_Form
 
 
 
-        ' Cancel returns an empty string, and converting it to Integer throws.
-        sort_indx = InputBox("Enter index of sort 0=x 1=y")
+        ' Cancel returns an empty string; that or non-numeric text ends the routine unsorted.
+        If Not Integer.TryParse(InputBox("Enter index of sort 0=x 1=y"), sort_indx) Then Exit Sub
 
         'this sb and and string to hold compiled text info items
         'to save to file
@@ -660,6 +660,7 @@ Partial Public Class Main_Form
         reflist_to_move.Clear()
 
         netclasses_to_avoid.Clear()
+        chklist_net_classes.Items.Clear()
 
         'populate netclass dialog
         g = CadAutomation.ActiveDocument.NetClasses("ALTIUM")
@@ -844,7 +845,7 @@ Partial Public Class Main_Form
 
                 s_array = New String(1) {}
                 s_array(0) = testcomp.RefDes
-                s_array(1) = tp_net.Name
+                s_array(1) = If(tp_net Is Nothing, "", tp_net.Name)
 
                 i = s_arraylist.Add(s_array)
 
