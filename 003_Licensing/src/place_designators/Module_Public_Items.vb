@@ -103,7 +103,7 @@ Public Module Module_Public_Items
                         PcbGui.ActiveRouteLayer = 1 'GUI active layer always top in PB
                         Display.[Option]("ManufacturingTop") = MGCPCB.EPcbGraphicsItemState.epcbGraphicsItemStateOnEnabled
                         Display.Visible("Assembly/Top") = MGCPCB.EPcbGraphicsItemState.epcbGraphicsItemStateOnEnabled
-                        Display.Visible("BoardGeometry/ASSEMBLY_TOP") = MGCPCB.EPcbGraphicsItemState.epcbGraphicsItemStateOffEnabled
+                        Display.Visible("BoardGeometry/ASSEMBLY_TOP") = MGCPCB.EPcbGraphicsItemState.epcbGraphicsItemStateOnEnabled
                         Display.Visible("BoardGeometry/PLACE_BOUND_TOP") = MGCPCB.EPcbGraphicsItemState.epcbGraphicsItemStateOnEnabled
                     Case 2
                         ' On side 2 the active layer is the last conductor layer, LayerCount.
@@ -135,7 +135,7 @@ Public Module Module_Public_Items
                         Display.Visible("BoardGeometry/SILKSCREEN_BOTTOM") = MGCPCB.EPcbGraphicsItemState.epcbGraphicsItemStateOnEnabled
                         Display.Visible("BoardGeometry/PLACE_BOUND_BOTTOM") = MGCPCB.EPcbGraphicsItemState.epcbGraphicsItemStateOnEnabled
                         Display.Visible("BoardGeometry/SILKSCREEN_REFDES") = MGCPCB.EPcbGraphicsItemState.epcbGraphicsItemStateOnEnabled
-                        Display.[Option]("SilkscreenTop") = MGCPCB.EPcbGraphicsItemState.epcbGraphicsItemStateOnEnabled
+                        Display.[Option]("SilkscreenBottom") = MGCPCB.EPcbGraphicsItemState.epcbGraphicsItemStateOnEnabled
                 End Select
 
         End Select
@@ -306,7 +306,7 @@ Public Module Module_Public_Items
         ' dir 0 sorts descending on element 0, the area.
         quicksort_arrlist_of_arrays_numeric(alist, 0, 0, alist.Count - 1, 0)
         ' An empty collection gives 0 / 0, which is NaN for a Double rather than an exception.
-        area_average = tot_area / comps.Count
+        area_average = tot_area / i
 
         Debug.Print("AREA_AVERAGE: " & area_average & " (mils)")
         Debug.Print("AREA_AVERAGE: " & area_average * 0.0000254 * 0.0000254 & " (mils)")
@@ -1180,6 +1180,7 @@ next_i:
         Dim siz As Size
 
         siz = TextRenderer.MeasureText(fabtxt_obj.TextString, silk_font)
+        If silk_font IsNot Nothing Then silk_font.Dispose()
 
         If obj_mode = 0 Then
 
