@@ -4,9 +4,9 @@ Namespace place_designators
     ''' </summary>
     Public Class txt_rect
         ''' <summary>
-        ''' X alone is stored as Integer, so it loses any fraction.
+        ''' X is stored as Double, like the other values.
         ''' </summary>
-        Private _x As Integer
+        Private _x As Double
         Private _y As Double
         Private _centerX As Double
         Private _centerY As Double
@@ -40,8 +40,7 @@ Namespace place_designators
                 Return _x
             End Get
             Set(value As Double)
-                ' CInt rounds half to even, so 2.5 becomes 2 and 3.5 becomes 4.
-                _x = CInt(value)
+                _x = value
             End Set
         End Property
 
@@ -82,12 +81,11 @@ Namespace place_designators
         End Property
 
         ''' <summary>
-        ''' Swaps X and Y and rounds the old Y into X. For example, X=3, Y=2.6 becomes X=3, Y=3, so
-        ''' two calls restore the values only when Y was whole.
+        ''' Swaps X and Y.
         ''' </summary>
         Public Sub Rotate90()
             Dim temp As Double = _x
-            _x = CInt(_y)
+            _x = _y
             _y = temp
         End Sub
     End Class
