@@ -16,7 +16,7 @@ Partial Public Class Main_Form
         Dim condat As MGCPCB.ConductiveAreas
         Dim temp_con As MGCPCB.ConductiveArea
         Dim vias As MGCPCB.Vias
-        file_path = Path.Combine(PcbHelpers.PcbDocument.Path, "c:\Test.rf")
+        file_path = Path.Combine(PcbHelpers.PcbDocument.Path, "Test.rf")
 
         If File.Exists(file_path) = False Then
             MsgBox("Select an RF Control File", MsgBoxStyle.OkOnly)
