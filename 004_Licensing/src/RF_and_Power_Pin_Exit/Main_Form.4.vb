@@ -188,6 +188,7 @@ Partial Public Class Main_Form
 				' If placing the area fails, the open transaction is still ended, and the loop
 				' moves on to the next pin.
 				PcbHelpers.PcbDocument.TransactionEnd(EmbeddedValues.ReadInt32(1744) <> 0)
+				MessageBox.Show(ex.Message)
 			End Try
 
 			' pad_pts is reset before the next pin so that no points from this pin carry over.
