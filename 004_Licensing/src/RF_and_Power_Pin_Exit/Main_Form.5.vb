@@ -24,7 +24,7 @@ Namespace RF_and_Power_Pin_Exit
             comp = pin.Component
             angle = comp.Orientation(MGCPCB.EPcbAngleUnit.epcbAngleUnitDegrees)
             If angle = 0.0# Then
-                center_angle2 = 90.0#
+                center_angle2 = 0.0#
             Else
                 center_angle2 = -angle
             End If
@@ -44,8 +44,8 @@ Namespace RF_and_Power_Pin_Exit
 
             'move the outline by the component position
             For point_count2 = 0 To UBound(VBContour, 2)
-                VBContour(0, point_count2) = VBContour(0, point_count2) + comp.PositionX(MGCPCB.EPcbUnit.epcbUnitCurrent)
-                VBContour(1, point_count2) = VBContour(1, point_count2) + comp.PositionY(MGCPCB.EPcbUnit.epcbUnitCurrent)
+                VBContour(0, point_count2) = VBContour(0, point_count2) - comp.PositionX(MGCPCB.EPcbUnit.epcbUnitCurrent)
+                VBContour(1, point_count2) = VBContour(1, point_count2) - comp.PositionY(MGCPCB.EPcbUnit.epcbUnitCurrent)
             Next
 
             'rotate the outline back by the component orientation
