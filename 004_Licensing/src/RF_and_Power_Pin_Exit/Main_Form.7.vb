@@ -35,8 +35,8 @@ Partial Public Class Main_Form
             Return ptary
         End If
 
-        ' This scales the field itself, so every later call starts from the already scaled value.
-        extension = r * 2 * extension
+        ' This scales a local copy, so the field keeps its value between calls.
+        Dim bend_extension As Double = r * 2 * extension
         Dim dx As Double = Nfbrx_lim - Nftlx_lim
         Dim dy As Double = Nfbry_lim - Nftly_lim
         Dim X_ext_needed As Double = (Nfbrx_lim - Nftlx_lim) / 2  ' amount of extension needed in x to clear the exit obstacle
@@ -113,7 +113,7 @@ Partial Public Class Main_Form
             x1_ = 0
             y1_ = bend_radius + r
             ' Rows 7 and 10 are the arc ends at local x = 0, and rows 8 and 9 are at local x =
-            ' extension. The inner and outer edges sit bend_radius ± r from the centre.
+            ' bend_extension. The inner and outer edges sit bend_radius ± r from the centre.
             pt_array = deg_ccw_rotation_about_pt(x1_, y1_, 180 - bend_angle)
             x1_ = pt_array(0)
             y1_ = pt_array(1)
@@ -122,7 +122,7 @@ Partial Public Class Main_Form
             new_ptary(7, 0) = x1_    ' // end of arc
             new_ptary(7, 1) = y1_
             new_ptary(7, 2) = 0    '
-            x1_ = extension
+            x1_ = bend_extension
             y1_ = bend_radius + r
             pt_array = deg_ccw_rotation_about_pt(x1_, y1_, 180 - bend_angle)
             x1_ = pt_array(0)
@@ -132,7 +132,7 @@ Partial Public Class Main_Form
             new_ptary(8, 0) = x1_    ' // end of top of pcb bend
             new_ptary(8, 1) = y1_
             new_ptary(8, 2) = 0    '
-            x1_ = extension
+            x1_ = bend_extension
             y1_ = bend_radius - r
             pt_array = deg_ccw_rotation_about_pt(x1_, y1_, 180 - bend_angle)
             x1_ = pt_array(0)
@@ -173,7 +173,7 @@ Partial Public Class Main_Form
             new_ptary(7, 0) = x1_
             new_ptary(7, 1) = y1_
             new_ptary(7, 2) = 0
-            x1_ = extension
+            x1_ = bend_extension
             y1_ = -bend_radius + r
             pt_array = deg_ccw_rotation_about_pt(x1_, y1_, bend_angle)
             x1_ = pt_array(0)
@@ -183,7 +183,7 @@ Partial Public Class Main_Form
             new_ptary(8, 0) = x1_
             new_ptary(8, 1) = y1_
             new_ptary(8, 2) = 0
-            x1_ = extension
+            x1_ = bend_extension
             y1_ = -bend_radius - r
             pt_array = deg_ccw_rotation_about_pt(x1_, y1_, bend_angle)
             x1_ = pt_array(0)
