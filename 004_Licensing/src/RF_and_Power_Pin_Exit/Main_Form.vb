@@ -73,6 +73,7 @@ Namespace RF_and_Power_Pin_Exit
                 If If(PcbHelpers.UserConfirmed, 1, 0) = EmbeddedValues.ReadInt32(132) Then
                     MsgBox(EmbeddedText.ReadString(325), CType(EmbeddedValues.ReadInt32(136), MsgBoxStyle), ObjectHolder.Value)
                     Me.Close()
+                    Exit Sub
                 End If
                 PcbHelpers.OpenDocument()
                 If If(PcbHelpers.UserConfirmed, 1, 0) = EmbeddedValues.ReadInt32(140) Then
