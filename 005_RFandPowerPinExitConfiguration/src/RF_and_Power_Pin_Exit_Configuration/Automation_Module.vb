@@ -310,10 +310,10 @@ Module Automation_Module
         clgs = doc.Pick(x - pick_d, y - pick_d, x + pick_d, y + pick_d, MGCPCB.EPcbObjectClassType.epcbObjectClassConductorLayerGfx)
         For Each item In clgs
             clg1 = item
-            ' Exit For stops the whole conductor search at the first excluded item, so the
-            ' function returns Nothing rather than trying the next picked object.
+            ' Continue For skips an excluded item, so the search goes on with the next picked
+            ' object.
             If clg_exclusion_list.Contains(clg1.Type2) Then
-                Exit For
+                Continue For
             End If
             geom = clg1.Geometry
             pt = get_closest_point_in_geom(geom, x, y)
@@ -1240,6 +1240,7 @@ docValidateErr_:
                 .Filter = "Text Files (*.txt)|*.txt"
                 If .ShowDialog = Windows.Forms.DialogResult.OK Then filename = .FileName
             End With
+            If filename = "" Then Return False
         End If
 
         ' Any existing file is removed before it is rewritten.
@@ -1250,7 +1251,7 @@ docValidateErr_:
             sw.Close()
         End Using
 
-        ' set_filename is reset to 0 after every write, and the function always reports True.
+        ' set_filename is reset to 0 after every write, and the function reports True.
         set_filename = 0
 
         Return True
