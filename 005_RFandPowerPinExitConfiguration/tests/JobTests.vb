@@ -42,6 +42,9 @@ Public Class JobTests
             Run(form, "Cmd_compute_radius_Click", form, EventArgs.Empty)
             MGCPCB.Gui.MouseClick(40, 20)
             Assert.Null(MGCPCB.Gui.ActiveCommand)
+            Run(form, "Cmd_compute_radius_Click", form, EventArgs.Empty)
+            MGCPCB.Gui.MouseClick(3, 3) ' a via: a padstack with no component
+            Assert.Null(MGCPCB.Gui.ActiveCommand)
             Assert.Equal("", w.AllText)
         End Using
     End Sub
@@ -95,6 +98,16 @@ Public Class JobTests
             Assert.Equal("6.65", Box(form, "txt_bend_radius").Text)
             Assert.Equal("0.64", Box(form, "txt_extension").Text)
             Assert.Equal("0", Box(form, "txt_base_extension").Text)
+            Chk(form, "chk_add_bend").Checked = False
+            Chk(form, "chk_width_override").Checked = True
+            Box(form, "txt_width_override").Text = "2"
+            Run(form, "Cmd_compute_radius_Click", form, EventArgs.Empty)
+            MGCPCB.Gui.MouseClick(24, 3.4)
+            MGCPCB.Gui.MouseMove(30, 1)
+            MGCPCB.Gui.MouseClick(30, 1)
+            ' The taper ends at x 26.085; past it runs the written-back extension, 0.94 of the 2 mm width.
+            Assert.Equal("0.94", Box(form, "txt_extension").Text)
+            Assert.Equal(27.96, StandIn.Design.Current.OfKind("area").Last().Points.Max(Function(p) p(0)), 2)
         End Using
     End Sub
 

@@ -715,6 +715,7 @@ Partial Public Class Main_Form
         Catch ex As Exception
 
             doc.TransactionEnd(False)
+            MsgBox("Unable to add the conductive area: " & ex.Message)
 
         End Try
 
@@ -768,6 +769,9 @@ Partial Public Class Main_Form
             Dim p_y As Double = pad.PositionY(EPcbUnit.epcbUnitCurrent)
 
             comp = pad.Component
+            If comp Is Nothing Then
+                Continue For
+            End If
             pins = comp.Pins("*")
 
             For Each pin As Pin In pins
@@ -906,11 +910,11 @@ Partial Public Class Main_Form
         If add_bend = True Then
 
             Select Case bend_angle
-                Case Is < 90, Is > 0
+                Case Is < 90
                     ia = get_intermediate_less_than_90(x, y)
                 Case Is = 90
                     ia = get_intermediate_90(x, y)
-                Case Is > 90, Is < 180
+                Case Is < 180
                     ia = get_intermediate_between_90_and_180(x, y)
                 Case Is = 180
                     ia = get_intermediate_180(x, y)
@@ -1112,6 +1116,7 @@ Partial Public Class Main_Form
 
         If x - r < td Then
             Debug.Print("fail h")
+            Return Nothing
         End If
 
         b = h * Math.Cos(bangle_rad)
@@ -2091,9 +2096,8 @@ Partial Public Class Main_Form
 
         Next ctr
 
-        ' The stored extension is a fraction of the trace width, and this turns it into a length.
-        ' Example: r 5 (width 10) and extension 0.4 give 4. The module value itself is replaced.
-        extension = r * 2 * extension
+        ' extension already holds a length here, set by get_arc_ptary or get_90_degree_ptary
+        ' before this runs.
 
         l = maxx - minx
         w = maxy - miny
@@ -2543,16 +2547,13 @@ Partial Public Class Main_Form
 
         Debug.Print("width is " & maxx - minx)
 
-        ' A bend radius this small stops here with a message. proceed is set False so the caller
+        ' A bend radius this small stops here and is logged. proceed is set False so the caller
         ' draws nothing, and the input array comes back unchanged.
-        If bend_radius <= r / 2 Then
-            MsgBox("The bend radius must be greater than half of the trace width. ")
+        If bend_radius <= r Then
+            Debug.Print("The bend radius must be greater than half of the trace width. ")
             proceed = False
             Return ptary
         End If
-
-        ' Turns the fraction of trace width into a length, as in get_new_ptary.
-        extension = r * 2 * extension
 
         l = maxx - minx
         Debug.Print("w is " & l)
