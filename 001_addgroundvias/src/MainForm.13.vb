@@ -274,6 +274,7 @@ Partial Public Class MainForm
                 End If
             Catch ex As Exception
                 doc.TransactionEnd(False)
+                MsgBox("Adding vias to the shape failed: " & ex.Message)
             End Try
         Next
 
@@ -352,9 +353,13 @@ Partial Public Class MainForm
             Dim v As MGCPCB.Via = Nothing
             If drc_mode = True Then
                 If doc.TransactionStart(MGCPCB.EPcbDRCMode.epcbDRCModeDRC) Then
-                    v = doc.PutVia(p.x, p.y, ps, gnd, Nothing, MGCPCB.EPcbAnchorType.epcbAnchorNone, MGCPCB.EPcbUnit.epcbUnitCurrent)
-                    If v IsNot Nothing And add_property_to_vias Then add_property_to_via(v)
-                    doc.TransactionEnd(True)
+                    Try
+                        v = doc.PutVia(p.x, p.y, ps, gnd, Nothing, MGCPCB.EPcbAnchorType.epcbAnchorNone, MGCPCB.EPcbUnit.epcbUnitCurrent)
+                        If v IsNot Nothing And add_property_to_vias Then add_property_to_via(v)
+                        doc.TransactionEnd(True)
+                    Catch ex As Exception
+                        doc.TransactionEnd(False)
+                    End Try
                 End If
             Else
                 v = doc.PutVia(p.x, p.y, ps, gnd, Nothing, MGCPCB.EPcbAnchorType.epcbAnchorNone, MGCPCB.EPcbUnit.epcbUnitCurrent)

@@ -331,6 +331,7 @@ Partial Public Class MainForm
                 ' On an error, the vias from this shape's transaction are rolled back, while the
                 ' vias placed for earlier shapes are kept.
                 doc.TransactionEnd(False)
+                MsgBox("Adding vias to the route border failed: " & ex.Message)
             End Try
 
         Next 'route_shp
