@@ -226,7 +226,8 @@ Partial Public Class Main_Form
 
 
             Catch ex As Exception
-                doc.TransactionEnd( True )
+                doc.TransactionEnd( False )
+                MsgBox( "Placing the solder mask ring failed: " & ex.Message )
             End Try
         End If
 

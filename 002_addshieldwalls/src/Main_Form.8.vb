@@ -312,11 +312,11 @@ Partial Public Class Main_Form
                     Next
 
                     ' This pass must run after the solid pass. Cutouts go into the area and
-                    ' obstruct created last, so a mask with holes but no solid shape leaves both
-                    ' as Nothing.
+                    ' obstruct created last; a mask with holes but no solid shape leaves both as
+                    ' Nothing, and its holes are skipped.
                     For Each external_wall_shape In mask.Shapes
                         points = external_wall_shape(EMaskEngineUnit.emeUnitCurrent)
-                        If external_wall_shape.Solid = False Then
+                        If external_wall_shape.Solid = False AndAlso touch_shields_cia IsNot Nothing Then
                             touch_shields_cia.Geometry.PutCutout(points)
                             touch_shields_place_obstruct.Geometry.PutCutout(points)
                         End If
@@ -338,7 +338,7 @@ Partial Public Class Main_Form
 
                     For Each external_wall_shape In mask.Shapes
                         points = external_wall_shape(EMaskEngineUnit.emeUnitCurrent)
-                        If external_wall_shape.Solid = False Then
+                        If external_wall_shape.Solid = False AndAlso touch_shields_cia IsNot Nothing Then
                             touch_shields_cia.Geometry.PutCutout(points)
                             touch_shields_place_obstruct.Geometry.PutCutout(points)
                         End If
