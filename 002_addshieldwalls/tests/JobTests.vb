@@ -173,6 +173,17 @@ Public Class JobTests
             ' Gate opening 30 mils plus wall thickness 20 mils: 1.27 mm around y = 20.
             Dim ends = d.OfKind("userlayergfx").Where(Function(g) g.Str("userlayer") = "RF_WALLS_INTERNAL" AndAlso g IsNot circle).Select(Function(g) String.Join(" ", g.Points.Select(Function(p) p(0).ToString("0.###") & "," & p(1).ToString("0.###")))).ToArray()
             Assert.Equal({"30,5 30,19.365", "30,20.635 30,35"}, ends)
+            ' A path that starts with an arc has no straight segment at its start: it stays whole.
+            For Each it In d.Items
+                it.Selected = False
+            Next
+            Dim arc_path As New StandIn.Item("userlayergfx") With {.Selected = True, .Points = New List(Of Double()) From {New Double() {30, 5, 0}, New Double() {32, 5, -2}, New Double() {34, 5, 0}, New Double() {34, 20, 0}}}
+            arc_path.Attrs("userlayer") = "RF_WALLS_INTERNAL"
+            d.Add(arc_path)
+            circle.Selected = True
+            circle.Points = New List(Of Double()) From {New Double() {30, 5, 0}, New Double() {29.5, 5, -0.5}, New Double() {30, 5, 0}}
+            Run(form, "Cmd_remove_gatesClick", form, EventArgs.Empty)
+            Assert.True(d.Contains(arc_path))
         End Using
     End Sub
 
@@ -192,8 +203,7 @@ Public Class JobTests
             Dim pts = bent.Points.Select(Function(p) String.Join(",", p.Select(Function(v) v.ToString("0.###")))).ToList()
             ' From the start to the first tangent point, the arc's centre (radius negative: a left
             ' turn), the second tangent point, on to the end.
-            Assert.Equal({"40,5,0", "49.365,5,0", "49.365,5.635,-0.635", "50,5.635,0"}, pts.Take(4).ToArray())
-            Assert.Equal("50,15,0", pts.Last())
+            Assert.Equal({"40,5,0", "49.365,5,0", "49.365,5.635,-0.635", "50,5.635,0", "50,15,0"}, pts.ToArray())
         End Using
     End Sub
 
@@ -290,6 +300,13 @@ Public Class JobTests
             Assert.Contains("Invalid Smoothing Factor", w.Messages(0))
             Assert.Contains("the selected net can't be found", w.Messages(1))
             Assert.Empty(Shields("area"))
+            ' Go-through mode asks for a missing output user layer; no answer ends the job.
+            Field(form, "cbo_select_chassis_net").Text = "GND"
+            Field(form, "rb_shields_go_through").Checked = True
+            Wall().Selected = True
+            SetGlobal(Prog, "mod_public_items", "rf_walls_output_userlayer", "NO_SUCH_LAYER")
+            form.add_walls()
+            Assert.Equal("No userlayer given.", Field(form, "lbl_status").Text)
         End Using
     End Sub
 End Class
