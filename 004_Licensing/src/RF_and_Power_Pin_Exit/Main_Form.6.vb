@@ -36,9 +36,8 @@ Partial Public Class Main_Form
                 y_max = ptary(EmbeddedValues.ReadInt32(2424), point)
             End If
         Next
-        ' The result is written back into the extension field. The next call therefore scales the
-        ' already-scaled value by r and the factor again.
-        extension = r * EmbeddedValues.ReadDouble(2436) * extension
+        ' This scales a local copy, so the field keeps its value between calls.
+        Dim cut_extension As Double = r * EmbeddedValues.ReadDouble(2436) * extension
         Dim width As Double = x_max - x_min
         Dim height As Double = y_max - y_min
         scale = (x_max - x_min) / EmbeddedValues.ReadDouble(2444)
@@ -48,10 +47,7 @@ Partial Public Class Main_Form
         ' If mode matches neither branch, isx stays 0 and ix_new equals x_max.
         Dim isx As Double
         If mode = EmbeddedValues.ReadInt32(2476) Then 'angle mode
-            ' set_angle is overwritten with radians, so after this runs the field no longer holds
-            ' degrees.
-            set_angle = (Math.PI / 180) * set_angle
-            Dim tan As Double = Math.Tan(set_angle)
+            Dim tan As Double = Math.Tan((Math.PI / 180) * set_angle)
             ' This gives the horizontal run for the set angle. For example, 30° with ix_out = 0.5
             ' gives 0.5 / 0.577 ≈ 0.866. An angle whose tangent is 0 makes this Infinity, or NaN
             ' when ix_out is also 0, and the value then flows into every x below.
@@ -125,13 +121,13 @@ Partial Public Class Main_Form
                 new_ptary(EmbeddedValues.ReadInt32(2984), EmbeddedValues.ReadInt32(2988)) = r
                 new_ptary(EmbeddedValues.ReadInt32(2992), EmbeddedValues.ReadInt32(2996)) = EmbeddedValues.ReadInt32(3000)
                 ' extension is a straight run added past the end of the slanted segment.
-                new_ptary(EmbeddedValues.ReadInt32(3004), EmbeddedValues.ReadInt32(3008)) = x_max + isx + extension
+                new_ptary(EmbeddedValues.ReadInt32(3004), EmbeddedValues.ReadInt32(3008)) = x_max + isx + cut_extension
                 new_ptary(EmbeddedValues.ReadInt32(3012), EmbeddedValues.ReadInt32(3016)) = r
                 new_ptary(EmbeddedValues.ReadInt32(3020), EmbeddedValues.ReadInt32(3024)) = EmbeddedValues.ReadInt32(3028)
-                new_ptary(EmbeddedValues.ReadInt32(3032), EmbeddedValues.ReadInt32(3036)) = x_max + isx + extension
+                new_ptary(EmbeddedValues.ReadInt32(3032), EmbeddedValues.ReadInt32(3036)) = x_max + isx + cut_extension
                 new_ptary(EmbeddedValues.ReadInt32(3040), EmbeddedValues.ReadInt32(3044)) = EmbeddedValues.ReadInt32(3048)
                 new_ptary(EmbeddedValues.ReadInt32(3052), EmbeddedValues.ReadInt32(3056)) = r
-                new_ptary(EmbeddedValues.ReadInt32(3060), EmbeddedValues.ReadInt32(3064)) = x_max + isx + extension
+                new_ptary(EmbeddedValues.ReadInt32(3060), EmbeddedValues.ReadInt32(3064)) = x_max + isx + cut_extension
                 new_ptary(EmbeddedValues.ReadInt32(3068), EmbeddedValues.ReadInt32(3072)) = -r
                 new_ptary(EmbeddedValues.ReadInt32(3076), EmbeddedValues.ReadInt32(3080)) = EmbeddedValues.ReadInt32(3084)
                 new_ptary(EmbeddedValues.ReadInt32(3088), EmbeddedValues.ReadInt32(3092)) = ix_new
@@ -159,10 +155,10 @@ Partial Public Class Main_Form
                 new_ptary(EmbeddedValues.ReadInt32(3280), EmbeddedValues.ReadInt32(3284)) = ix_new
                 new_ptary(EmbeddedValues.ReadInt32(3288), EmbeddedValues.ReadInt32(3292)) = r
                 new_ptary(EmbeddedValues.ReadInt32(3296), EmbeddedValues.ReadInt32(3300)) = EmbeddedValues.ReadInt32(3304)
-                new_ptary(EmbeddedValues.ReadInt32(3308), EmbeddedValues.ReadInt32(3312)) = x_max + isx + extension
+                new_ptary(EmbeddedValues.ReadInt32(3308), EmbeddedValues.ReadInt32(3312)) = x_max + isx + cut_extension
                 new_ptary(EmbeddedValues.ReadInt32(3316), EmbeddedValues.ReadInt32(3320)) = r
                 new_ptary(EmbeddedValues.ReadInt32(3324), EmbeddedValues.ReadInt32(3328)) = EmbeddedValues.ReadInt32(3332)
-                new_ptary(EmbeddedValues.ReadInt32(3336), EmbeddedValues.ReadInt32(3340)) = x_max + isx + extension
+                new_ptary(EmbeddedValues.ReadInt32(3336), EmbeddedValues.ReadInt32(3340)) = x_max + isx + cut_extension
                 new_ptary(EmbeddedValues.ReadInt32(3344), EmbeddedValues.ReadInt32(3348)) = -r
                 new_ptary(EmbeddedValues.ReadInt32(3352), EmbeddedValues.ReadInt32(3356)) = EmbeddedValues.ReadInt32(3360)
                 new_ptary(EmbeddedValues.ReadInt32(3364), EmbeddedValues.ReadInt32(3368)) = ix_new

@@ -40,8 +40,8 @@ Partial Public Class Main_Form
             Licensing.PcbHelpers.UserConfirmed = True
             Return ptary
         Else
-            ' Scale the extension by the pin size.
-            extension = r * 2 * extension
+            ' Scale a local copy of the extension by the pin size.
+            Dim bend_extension As Double = r * 2 * extension
 
             ' Get the size of the pin.
             x4 = x_max - x_min
@@ -132,7 +132,7 @@ Partial Public Class Main_Form
                 new_ptary(1, 7) = start_y
                 new_ptary(2, 7) = 0
                 ' Make the outer end of the cap.
-                start_x = extension
+                start_x = bend_extension
                 start_y = bend_radius + r
                 new_x_y = rotate_and_return_x_y(start_x, start_y, 180 - bend_angle)
                 start_x = new_x_y(0)
@@ -143,7 +143,7 @@ Partial Public Class Main_Form
                 new_ptary(1, 8) = start_y
                 new_ptary(2, 8) = 0
                 ' Make the inner end of the cap.
-                end_x = extension
+                end_x = bend_extension
                 ' Before rotation the two cap ends differ by 2r in y, so mid_r = r spans half that
                 ' gap.
                 end_y = bend_radius - r
@@ -196,7 +196,7 @@ Partial Public Class Main_Form
                 new_ptary(1, 7) = start_y
                 new_ptary(2, 7) = 0
                 ' Make the inner end of the cap.
-                start_x = extension
+                start_x = bend_extension
                 start_y = -bend_radius + r
                 new_x_y = rotate_and_return_x_y(start_x, start_y, bend_angle)
                 start_x = new_x_y(0)
@@ -207,7 +207,7 @@ Partial Public Class Main_Form
                 new_ptary(1, 8) = start_y
                 new_ptary(2, 8) = 0
                 ' Make the outer end of the cap.
-                end_x = extension
+                end_x = bend_extension
                 end_y = -bend_radius - r
                 new_x_y = rotate_and_return_x_y(end_x, end_y, bend_angle)
                 end_x = new_x_y(0)
