@@ -36,9 +36,10 @@ Public Class DoublePoint
 End Class
 
 ''' <summary>
-''' A point whose coordinates start at 0 until they are assigned. 002's Main_Form.16.vb holds
-''' Point2D and line_intersection, and 001's MainForm.LoopOptionsAndGeometryClasses.vb line2, but those files also hold part
-''' of their own main form, so they cannot be taken into this build.
+''' A point whose coordinates start at 0 until they are assigned. 002's
+''' Main_Form.HoverHelpAndGeometryClasses.vb holds Point2D and line_intersection, and 001's
+''' MainForm.LoopOptionsAndGeometryClasses.vb line2, but those files also hold part of their own
+''' main form, so they cannot be taken into this build.
 ''' </summary>
 Public Class Point2D
     Public Property x As Double
