@@ -6,7 +6,7 @@ Public Class JobTests
         Return StandIn.Design.Current.OfKind(kind).Where(Function(i) i.Props.ContainsKey("SHIELDS")).ToList()
     End Function
 
-    ''' <summary>Job 2: touch mode puts solder mask, walls, conductive areas and obstructs, tagged SHIELDS.</summary>
+    ''' <summary>Touch mode puts solder mask, walls, conductive areas and obstructs, tagged SHIELDS.</summary>
     <Fact>
     Public Sub AddWalls_TouchMode_PutsShieldObjects()
         Using w As New ModalWatcher With {.Answer = DialogResult.No}, form = ShieldWalls.Start()
@@ -59,7 +59,7 @@ Public Class JobTests
         Return StandIn.Design.Current.OfKind("userlayergfx").First(Function(g) g.Str("userlayer") = "RF_WALLS_INTERNAL")
     End Function
 
-    ''' <summary>Job 3: go-through mode puts walls, obstructs and solder mask, then the drill dialog
+    ''' <summary>Go-through mode puts walls, obstructs and solder mask, then the drill dialog
     ''' puts the inside contours.</summary>
     <Fact>
     Public Sub AddWalls_GoThroughMode_PutsWallsThenContoursWithTheChosenDrill()
@@ -86,7 +86,7 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 3, a wall across the board outline (with an inside wall): the outline and route
+    ''' <summary>A wall across the board outline (with an inside wall): the outline and route
     ''' border are put anew around the wall's cutout, with a solder mask ring along the new outline.</summary>
     <Fact>
     Public Sub AddWalls_GoThroughAcrossTheOutline_PutsNewOutlineAndRouteBorder()
@@ -108,7 +108,7 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 4: external walls along the board outline (copper band inside the route border,
+    ''' <summary>External walls along the board outline (copper band inside the route border,
     ''' solder mask to the edge).</summary>
     <Fact>
     Public Sub ExternalWalls_AlongTheBoardOutline()
@@ -125,7 +125,7 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 5: overlapping SHIELDS areas, solder mask and obstructs are merged and put back.</summary>
+    ''' <summary>Overlapping SHIELDS areas, solder mask and obstructs are merged and put back.</summary>
     <Fact>
     Public Sub CombineShapes_MergesEachKindOfShieldObject()
         Using w As New ModalWatcher, form = ShieldWalls.Start()
@@ -142,7 +142,7 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 6: every SHIELDS object goes; the others stay.</summary>
+    ''' <summary>Every SHIELDS object goes; the others stay.</summary>
     <Fact>
     Public Sub DeleteShieldObjects_RemovesOnlyTaggedObjects()
         Using w As New ModalWatcher, form = ShieldWalls.Start()
@@ -157,7 +157,7 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 7: without a selected circle a message; with one the selected wall is split
+    ''' <summary>Without a selected circle a message; with one the selected wall is split
     ''' around it by the gate opening plus the wall thickness.</summary>
     <Fact>
     Public Sub RemoveGates_SplitsTheSelectedWallAtTheCircle()
@@ -187,7 +187,7 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 8: the corner of a selected path gets a bend of the bend radius (25 mils).</summary>
+    ''' <summary>The corner of a selected path gets a bend of the bend radius (25 mils).</summary>
     <Fact>
     Public Sub AddCurvesToPath_RoundsTheCorner()
         Using w As New ModalWatcher, form = ShieldWalls.Start()
@@ -207,7 +207,7 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 9: the board outline saved to a file comes back from it.</summary>
+    ''' <summary>The board outline saved to a file comes back from it.</summary>
     <Fact>
     Public Sub SaveAndRestoreBoardOutline_BringsTheOutlineBack()
         Dim file = Path.Combine(Path.GetTempPath(), "outline_" & Guid.NewGuid().ToString("N") & ".txt")
@@ -221,7 +221,7 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 10: the design is saved in place.</summary>
+    ''' <summary>The design is saved in place.</summary>
     <Fact>
     Public Sub SavePcb_WritesTheDesignBack()
         Using w As New ModalWatcher, form = ShieldWalls.Start()
@@ -233,7 +233,7 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 11: the conductive areas under a mounting hole get a cutout over it.</summary>
+    ''' <summary>The conductive areas under a mounting hole get a cutout over it.</summary>
     <Fact>
     Public Sub ClearMountingHoles_CutsTheAreasOverEachHole()
         Using w As New ModalWatcher, form = ShieldWalls.Start()
@@ -247,7 +247,7 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 12: the settings boxes, check boxes, radios and layer lists set what the jobs
+    ''' <summary>The settings boxes, check boxes, radios and layer lists set what the jobs
     ''' read; hover help shows in the status line.</summary>
     <Fact>
     Public Sub Settings_SetWhatTheJobsRead()
@@ -277,7 +277,7 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>Job 13: keep on top follows its check box; Quit closes the window.</summary>
+    ''' <summary>Keep on top follows its check box; Quit closes the window.</summary>
     <Fact>
     Public Sub KeepOnTopAndQuit()
         Using w As New ModalWatcher, form = ShieldWalls.Start()

@@ -12,7 +12,7 @@ Public Class StartTests
         End Using
     End Sub
 
-    ''' <summary>Job 1: the Shown set-up and the poll timer's first tick.</summary>
+    ''' <summary>The Shown set-up and the poll timer's first tick.</summary>
     <Fact>
     Public Sub Shown_BehindTheChecks_ReadsSetupFileAndFillsNetAndUserLayerLists()
         Using w As New ModalWatcher, form = ShieldWalls.Start()
