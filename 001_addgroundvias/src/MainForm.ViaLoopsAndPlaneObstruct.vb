@@ -40,23 +40,18 @@ Partial Public Class MainForm
                 ' first), then one for each consecutive pair. Each loop is built only from the
                 ' loop before it.
                 nptloc = get_new_multiloop_point(last_pt, first_pt)
-                If Double.IsNaN(nptloc.x) Or Double.IsNaN(nptloc.y) Then
-                    MessageBox.Show(Me, "Lengthwise Via Separation (x) is too small for the nested loops. Reset it then try again",
-                    "Bad input", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                    Return Nothing
-                End If
                 newvl2.Add(nptloc)
                 For z As Integer = 0 To newvl.Count - 2
                     last_pt = newvl.Item(z)
                     first_pt = newvl.Item(z + 1)
                     nptloc = get_new_multiloop_point(last_pt, first_pt)
-                    If Double.IsNaN(nptloc.x) Or Double.IsNaN(nptloc.y) Then
-                        MessageBox.Show(Me, "Lengthwise Via Separation (x) is too small for the nested loops. Reset it then try again",
-                        "Bad input", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                        Return Nothing
-                    End If
                     newvl2.Add(nptloc)
                 Next
+                If newvl2.Exists(Function(p) Double.IsNaN(p.x) Or Double.IsNaN(p.y)) Then
+                    MessageBox.Show(Me, "Lengthwise Via Separation (x) is too small for the nested loops. Reset it then try again",
+                    "Bad input", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Return Nothing
+                End If
                 new_vl_list.Add(newvl2)
             Else
                 msk.Oversize(ovs, EMaskEngineOversizeType.emeOversizeTypeRound, EMaskEngineUnit.emeUnitCurrent)

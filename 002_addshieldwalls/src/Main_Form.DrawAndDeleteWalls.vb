@@ -15,9 +15,7 @@ Partial Public Class Main_Form
         If current_ul Is Nothing Then
             CreateUserLayer(rf_walls_output_userlayer)
             current_ul = doc.FindUserLayer(rf_walls_output_userlayer)
-        End If
-        If current_ul Is Nothing Then
-            Exit Sub
+            If current_ul Is Nothing Then Exit Sub
         End If
 
         ' Walls from an earlier run are cleared first, so repeated runs replace the output instead
