@@ -31,7 +31,7 @@ Partial Public Class Main_Form
         decimals2 = PcbHelpers.PcbDocument.CurrentUnit
         'convert UI units to mils
         PcbHelpers.PcbDocument.CurrentUnit = EPcbUnit.epcbUnitMils
-        Dim cos_angle As Double = Cos(angle * PI / 180)
+        Dim cos_angle As Double = Cos(DegreesToRadians(angle))
         ' These sentinels are overwritten by the first point. If the array has no columns they
         ' stay in place and flow into the geometry below.
         xmin = 9999999
@@ -68,8 +68,8 @@ Partial Public Class Main_Form
         circle_rad = part_number / 2
         center_x = (xmax + xmin) / 2
         center_y = (ymax + ymin) / 2
-        straight_length = xmax + circle_rad + (circle_rad * Tan(52.56 * PI / 180))
-        circle_rad2 = straight_length - (Tan(52.56 * PI / 180) * circle_rad * cos_angle)
+        straight_length = xmax + circle_rad + (circle_rad * Tan(DegreesToRadians(52.56)))
+        circle_rad2 = straight_length - (Tan(DegreesToRadians(52.56)) * circle_rad * cos_angle)
         x_mid_perp = xmax - xmin
         y_mid_perp = ymax - ymin
 

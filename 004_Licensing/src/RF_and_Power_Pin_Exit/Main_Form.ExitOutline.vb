@@ -47,7 +47,7 @@ Partial Public Class Main_Form
         ' If mode matches neither branch, isx stays 0 and ix_new equals x_max.
         Dim isx As Double
         If mode = EmbeddedValues.ReadInt32(2476) Then 'angle mode
-            Dim tan As Double = Math.Tan((Math.PI / 180) * set_angle)
+            Dim tan As Double = Math.Tan(DegreesToRadians(set_angle))
             ' This gives the horizontal run for the set angle. For example, 30° with ix_out = 0.5
             ' gives 0.5 / 0.577 ≈ 0.866. An angle whose tangent is 0 makes this Infinity, or NaN
             ' when ix_out is also 0, and the value then flows into every x below.
