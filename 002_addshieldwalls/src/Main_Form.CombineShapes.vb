@@ -123,11 +123,11 @@ Partial Public Class Main_Form
                         con_cp = doc.PutConductiveArea(1, nt, pt_cnt, pts)
                         con_cp.PutProperty(pn, pv)
 
-                        ' Every hole in the mask is cut into each new area, not only the holes
-                        ' that lie inside it.
+                        ' A hole is cut only into the new area whose outline holds it.
                         For Each csp In msk.Shapes
-                            If csp.Solid = False Then
-                                con_cp.Geometry.PutCutout(csp.Points(EMaskEngineUnit.emeUnitCurrent))
+                            pts = csp.Points(EMaskEngineUnit.emeUnitCurrent)
+                            If csp.Solid = False AndAlso con_cp.Geometry.IsPointEnclosed(pts(0, 0), pts(1, 0)) Then
+                                con_cp.Geometry.PutCutout(pts)
                             End If
                         Next
 
@@ -194,8 +194,9 @@ Partial Public Class Main_Form
                         con_cp.PutProperty(pn, pv)
 
                         For Each csp In msk.Shapes
-                            If csp.Solid = False Then
-                                con_cp.Geometry.PutCutout(csp.Points(EMaskEngineUnit.emeUnitCurrent))
+                            pts = csp.Points(EMaskEngineUnit.emeUnitCurrent)
+                            If csp.Solid = False AndAlso con_cp.Geometry.IsPointEnclosed(pts(0, 0), pts(1, 0)) Then
+                                con_cp.Geometry.PutCutout(pts)
                             End If
                         Next
 
@@ -263,8 +264,9 @@ Partial Public Class Main_Form
                         fl_gfx.PutProperty(pn, pv)
 
                         For Each csp In msk.Shapes
-                            If csp.Solid = False Then
-                                fl_gfx.Geometry.PutCutout(csp.Points(EMaskEngineUnit.emeUnitCurrent))
+                            pts = csp.Points(EMaskEngineUnit.emeUnitCurrent)
+                            If csp.Solid = False AndAlso fl_gfx.Geometry.IsPointEnclosed(pts(0, 0), pts(1, 0)) Then
+                                fl_gfx.Geometry.PutCutout(pts)
                             End If
                         Next
 
@@ -324,8 +326,9 @@ Partial Public Class Main_Form
                         fl_gfx.PutProperty(pn, pv)
 
                         For Each csp In msk.Shapes
-                            If csp.Solid = False Then
-                                fl_gfx.Geometry.PutCutout(csp.Points(EMaskEngineUnit.emeUnitCurrent))
+                            pts = csp.Points(EMaskEngineUnit.emeUnitCurrent)
+                            If csp.Solid = False AndAlso fl_gfx.Geometry.IsPointEnclosed(pts(0, 0), pts(1, 0)) Then
+                                fl_gfx.Geometry.PutCutout(pts)
                             End If
                         Next
 
@@ -390,8 +393,9 @@ Partial Public Class Main_Form
                         pl_obj.PutProperty(pn, pv)
 
                         For Each csp In msk.Shapes
-                            If csp.Solid = False Then
-                                pl_obj.Geometry.PutCutout(csp.Points(EMaskEngineUnit.emeUnitCurrent))
+                            pts = csp.Points(EMaskEngineUnit.emeUnitCurrent)
+                            If csp.Solid = False AndAlso pl_obj.Geometry.IsPointEnclosed(pts(0, 0), pts(1, 0)) Then
+                                pl_obj.Geometry.PutCutout(pts)
                             End If
                         Next
 
@@ -452,8 +456,9 @@ Partial Public Class Main_Form
                         pl_obj.PutProperty(pn, pv)
 
                         For Each csp In msk.Shapes
-                            If csp.Solid = False Then
-                                pl_obj.Geometry.PutCutout(csp.Points(EMaskEngineUnit.emeUnitCurrent))
+                            pts = csp.Points(EMaskEngineUnit.emeUnitCurrent)
+                            If csp.Solid = False AndAlso pl_obj.Geometry.IsPointEnclosed(pts(0, 0), pts(1, 0)) Then
+                                pl_obj.Geometry.PutCutout(pts)
                             End If
                         Next
 

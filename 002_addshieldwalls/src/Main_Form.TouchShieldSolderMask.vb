@@ -15,6 +15,7 @@ Partial Public Class Main_Form
         Dim count As Integer
         Dim pout As Object
         Dim s As MASKENGINEAUTOMATIONCONTROLLERLib.Shape
+        Dim h As MASKENGINEAUTOMATIONCONTROLLERLib.Shape
         Dim pkey As String = "SHIELDS"
         Dim pval As String = "True"
         ' Edits run only if the transaction opens, with rule checking off so placing graphics
@@ -32,14 +33,11 @@ Partial Public Class Main_Form
                         If s.Solid Then
                             pnp = doc.PutFabricationLayerGfx(EPcbFabricationType.epcbFabSoldermask, EPcbSide.epcbSideTop, 0, count, pout, True, Nothing, EPcbUnit.epcbUnitCurrent)
                             pnp.PutProperty(pkey, pval)
-                        End If
-                    Next
-                    ' Solids are placed first so a graphic exists; every cutout goes on the
-                    ' graphic last placed.
-                    For Each s In mask.Shapes
-                        pout = s.Polygons(EMaskEngineUnit.emeUnitCurrent)
-                        If s.Solid = False AndAlso pnp IsNot Nothing Then
-                            pnp.Geometry.PutCutout(pout, EPcbUnit.epcbUnitCurrent)
+                            ' A hole is cut only into the graphic whose outline holds it.
+                            For Each h In mask.Shapes
+                                pout = h.Polygons(EMaskEngineUnit.emeUnitCurrent)
+                                If h.Solid = False AndAlso pnp.Geometry.IsPointEnclosed(pout(0, 0), pout(1, 0)) Then pnp.Geometry.PutCutout(pout, EPcbUnit.epcbUnitCurrent)
+                            Next
                         End If
                     Next
                 Case 1 'bottom
@@ -49,11 +47,12 @@ Partial Public Class Main_Form
                         If s.Solid Then
                             pnp = doc.PutFabricationLayerGfx(EPcbFabricationType.epcbFabSoldermask, EPcbSide.epcbSideBottom, 0, count, pout, True, Nothing, EPcbUnit.epcbUnitCurrent)
                             pnp.PutProperty(pkey, pval)
+                            ' A hole is cut only into the graphic whose outline holds it.
+                            For Each h In mask.Shapes
+                                pout = h.Polygons(EMaskEngineUnit.emeUnitCurrent)
+                                If h.Solid = False AndAlso pnp.Geometry.IsPointEnclosed(pout(0, 0), pout(1, 0)) Then pnp.Geometry.PutCutout(pout, EPcbUnit.epcbUnitCurrent)
+                            Next
                         End If
-                    Next
-                    For Each s In mask.Shapes
-                        pout = s.Polygons(EMaskEngineUnit.emeUnitCurrent)
-                        If s.Solid = False AndAlso pnp IsNot Nothing Then pnp.Geometry.PutCutout(pout, EPcbUnit.epcbUnitCurrent)
                     Next
             End Select
             ' True commits all placements and cutouts together.

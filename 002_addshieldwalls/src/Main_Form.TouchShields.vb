@@ -283,7 +283,7 @@ Partial Public Class Main_Form
 
     ''' <summary>
     ''' Each solid shape becomes a conductive area on the net and a placement obstruct, both tagged
-    ''' SHIELDS=True. Holes are added afterwards as cutouts.
+    ''' SHIELDS=True. Each hole is cut out of the area and obstruct whose outline holds it.
     ''' </summary>
     Public Sub place_shapes_for_touch_shields(ByVal mask As MASKENGINEAUTOMATIONCONTROLLERLib.Mask, ByVal net As Net)
         Dim touch_shields_cia As ConductorLayerGfx
@@ -291,6 +291,7 @@ Partial Public Class Main_Form
         Dim points_count As Integer
         Dim points As Object
         Dim external_wall_shape As MASKENGINEAUTOMATIONCONTROLLERLib.Shape
+        Dim hole_shape As MASKENGINEAUTOMATIONCONTROLLERLib.Shape
         Dim attribute_name As String = "SHIELDS"
         Dim attribue_value As String = "True"
 
@@ -308,17 +309,15 @@ Partial Public Class Main_Form
 
                             touch_shields_place_obstruct = doc.PutPlacementObstruct(1, 0, points_count, points)
                             touch_shields_place_obstruct.PutProperty(attribute_name, attribue_value)
-                        End If
-                    Next
 
-                    ' This pass must run after the solid pass. Cutouts go into the area and
-                    ' obstruct created last; a mask with holes but no solid shape leaves both as
-                    ' Nothing, and its holes are skipped.
-                    For Each external_wall_shape In mask.Shapes
-                        points = external_wall_shape(EMaskEngineUnit.emeUnitCurrent)
-                        If external_wall_shape.Solid = False AndAlso touch_shields_cia IsNot Nothing Then
-                            touch_shields_cia.Geometry.PutCutout(points)
-                            touch_shields_place_obstruct.Geometry.PutCutout(points)
+                            ' A hole is cut only into the area and obstruct whose outline holds it.
+                            For Each hole_shape In mask.Shapes
+                                points = hole_shape(EMaskEngineUnit.emeUnitCurrent)
+                                If hole_shape.Solid = False AndAlso touch_shields_cia.Geometry.IsPointEnclosed(points(0, 0), points(1, 0)) Then
+                                    touch_shields_cia.Geometry.PutCutout(points)
+                                    touch_shields_place_obstruct.Geometry.PutCutout(points)
+                                End If
+                            Next
                         End If
                     Next
                 Case 1
@@ -333,14 +332,15 @@ Partial Public Class Main_Form
                             ' side 0.
                             touch_shields_place_obstruct = doc.PutPlacementObstruct(512, 0, points_count, points)
                             touch_shields_place_obstruct.PutProperty(attribute_name, attribue_value)
-                        End If
-                    Next
 
-                    For Each external_wall_shape In mask.Shapes
-                        points = external_wall_shape(EMaskEngineUnit.emeUnitCurrent)
-                        If external_wall_shape.Solid = False AndAlso touch_shields_cia IsNot Nothing Then
-                            touch_shields_cia.Geometry.PutCutout(points)
-                            touch_shields_place_obstruct.Geometry.PutCutout(points)
+                            ' A hole is cut only into the area and obstruct whose outline holds it.
+                            For Each hole_shape In mask.Shapes
+                                points = hole_shape(EMaskEngineUnit.emeUnitCurrent)
+                                If hole_shape.Solid = False AndAlso touch_shields_cia.Geometry.IsPointEnclosed(points(0, 0), points(1, 0)) Then
+                                    touch_shields_cia.Geometry.PutCutout(points)
+                                    touch_shields_place_obstruct.Geometry.PutCutout(points)
+                                End If
+                            Next
                         End If
                     Next
             End Select

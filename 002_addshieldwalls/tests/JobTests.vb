@@ -11,17 +11,21 @@ Public Class JobTests
     Public Sub AddWalls_TouchMode_PutsShieldObjects()
         Using w As New ModalWatcher With {.Answer = DialogResult.No}, form = ShieldWalls.Start()
             StandIn.Design.Current.Add(StandIn.Design.ParseLine("via" & vbTab & "x=30.3" & vbTab & "y=14" & vbTab & "padstack=VIA_0.5_0.25" & vbTab & "net=SIG1" & vbTab & "start=1" & vbTab & "end=4"))
+            For Each half In {"36,14 46,14 46,26", "46,26 36,26 36,14"}
+                StandIn.Design.Current.Add(StandIn.Design.ParseLine("userlayergfx" & vbTab & "userlayer=RF_WALLS_INTERNAL" & vbTab & "width=0.5" & vbTab & "pts=" & half))
+            Next
             Run(form, "Cmd_add_wallClick", form, EventArgs.Empty)
             Assert.NotEmpty(Shields("fabgfx"))
+            Assert.False(Shields("fabgfx").Any(Function(f) Covers(f, 41, 20)))
             Assert.All(Shields("fabgfx"), Sub(f) Assert.Equal(1, f.Num("side")))
             Assert.NotEmpty(Shields("userlayergfx"))
             Assert.All(Shields("userlayergfx"), Sub(g) Assert.Equal("RF_WALLS", g.Str("userlayer")))
             Assert.All(Shields("area"), Sub(a) Assert.Equal(("GND", 1), (a.Net, a.Layer)))
             Assert.Equal(Shields("area").Count, Shields("placeobstruct").Count)
             ' The wall at x = 30 is cut where SIG1 crosses it (y = 30), at the cleared gap (y = 18..22)
-            ' and beside the SIG1 via at 30.3, 14.
+            ' and beside the SIG1 via at 30.3, 14; the closed wall (36..46, 14..26) keeps its inside open.
             Dim inWall = Function(x As Double, y As Double) Shields("area").Any(Function(a) Covers(a, x, y))
-            Assert.Equal({True, False, False, False}, {inWall(30, 25), inWall(30, 30), inWall(30, 20), inWall(30.2, 14)})
+            Assert.Equal({True, False, False, False, False}, {inWall(30, 25), inWall(30, 30), inWall(30, 20), inWall(30.2, 14), inWall(41, 20)})
             ' On the output layer: the external walls along all four sides, the inside wall and the boss.
             Dim onOutput = Function(x As Double, y As Double) Shields("userlayergfx").Any(Function(g) Covers(g, x, y))
             Assert.All({onOutput(0.5, 20), onOutput(59.5, 20), onOutput(30, 0.5), onOutput(30, 39.5), onOutput(30, 25), onOutput(6, 5)}, Sub(b) Assert.True(b))
@@ -132,13 +136,20 @@ Public Class JobTests
             For Each k In {"area", "fabgfx", "placeobstruct"}
                 PutShield(k, 10, 20)
                 PutShield(k, 12, 22)
+                ' Eight squares merge into a ring round the hole 34..36, 9..11.
+                For Each xy In {(30, 5), (33, 5), (36, 5), (36, 8), (36, 11), (33, 11), (30, 11), (30, 8)}
+                    PutShield(k, xy.Item1, xy.Item2)
+                Next
             Next
             Run(form, "cmd_combine_shapes_Click", form, EventArgs.Empty)
             For Each k In {"area", "fabgfx", "placeobstruct"}
-                Dim merged = Shields(k).Single()
-                Assert.True(Covers(merged, 11, 21) AndAlso Covers(merged, 15, 25), k)
+                Dim merged = Shields(k).Single(Function(s) Covers(s, 11, 21))
+                Assert.True(Covers(merged, 15, 25), k)
+                ' The ring's hole is cut out of the ring alone.
+                Assert.Empty(merged.Cutouts)
+                Assert.Equal({True, False}, {Shields(k).Any(Function(s) Covers(s, 31, 10)), Shields(k).Any(Function(s) Covers(s, 35, 10))})
             Next
-            Assert.Equal("GND", Shields("area").Single().Net)
+            Assert.All(Shields("area"), Sub(a) Assert.Equal("GND", a.Net))
         End Using
     End Sub
 
