@@ -105,7 +105,7 @@ Partial Public Class Main_Form
         End If
         If txt_mousehole_clearance.Text = "" Then Exit Sub
         If verify_numeric_input(txt_mousehole_clearance) Then
-            mousehole_clearance = CInt(txt_mousehole_clearance.Text)
+            mousehole_clearance = CDbl(txt_mousehole_clearance.Text)
         Else
             txt_mousehole_clearance.Text = ""
         End If

@@ -150,7 +150,7 @@ Partial Public Class Main_Form
             Case 4
                 uconv = 39.37008
             Case 5
-                uconv = 39370.08
+                uconv = 0.03937008
         End Select
         wall_thickness_ext = wall_thickness_ext * uconv
         wall_thickness = wall_thickness * uconv
@@ -162,6 +162,7 @@ Partial Public Class Main_Form
         cutout_clearance = cutout_clearance * uconv
         route_clearance = route_clearance * uconv
         soldermask_clearance = soldermask_clearance * uconv
+        mousehole_clearance = mousehole_clearance * uconv
 
         ' The second factor is applied to the values already in mils, so this must run after the
         ' first block.
@@ -185,6 +186,7 @@ Partial Public Class Main_Form
         cutout_clearance = cutout_clearance * uconv
         route_clearance = route_clearance * uconv
         soldermask_clearance = soldermask_clearance * uconv
+        mousehole_clearance = mousehole_clearance * uconv
 
     End Sub
 

@@ -25,6 +25,17 @@ Public Class StartTests
             Assert.NotNull(StandIn.Design.Current.Find("userlayer", "RF_WALLS_CLEAR_2"))
             Assert.Equal("GND", Field(form, "cbo_select_chassis_net").Text)
             Assert.Equal("RF_WALLS_INTERNAL", Field(form, "cbo_internal_walls_source").Text)
+            ' A setup file in microns (unit 5): 508 and 254 um are 20 and 10 mils.
+            Dim setupDir = Path.Combine(Application.StartupPath, "setup_files")
+            Directory.CreateDirectory(setupDir)
+            Try
+                File.WriteAllText(Path.Combine(setupDir, "add_shield_walls_setup.txt"), "unit" & vbTab & "5" & vbLf & "wall_thickness" & vbTab & "508" & vbLf & "mousehole_clearance" & vbTab & "254" & vbLf)
+                form.setup()
+            Finally
+                Directory.Delete(setupDir, True)
+            End Try
+            Assert.Equal({"0.508", "0.254"}, {Field(form, "txt_wall_thickness").Text, Field(form, "txt_mousehole_clearance").Text})
+            Assert.Equal(0.254, CDbl(GetGlobal(Prog, "mod_public_items", "mousehole_clearance")), 6)
         End Using
     End Sub
 End Class
