@@ -386,7 +386,7 @@ Public Module mod_public_items
         theta = convert_to_radians(theta)
         ' Distance from a tangent point to the corner, r * tan(half the swept angle); a 90 degree
         ' arc of radius 10 gives 10. The corner exists only for arcs under 180 degrees.
-        length = Math.Tan(theta) * r
+        length = Math.Tan(theta) * Math.Abs(r)
         line = New LineSegment(ang1x, ang1y, angpx, angpy)
         line.set_vector()
         line.set_x2y2()
@@ -696,8 +696,11 @@ Public Module mod_public_items
         ang3 = get_angle_in_radians(x0, y0, x3, y3)
         ang3 = ang3 * 180 / Math.PI
         gfxw = pt2.z
-        ' Atan2 angles lie in (-180, 180], so wrapping by 360 keeps the counterclockwise sweep
-        ' positive. Equal start and end angles count as a full circle here.
+        ' Atan2 angles lie in (-180, 180]; they are taken into [0, 360) first, so that a start or
+        ' end at 0 is read as 360 only where that keeps the sweep under a full turn. Equal start
+        ' and end angles count as a full circle here.
+        If ang1 < 0 Then ang1 = ang1 + 360
+        If ang3 < 0 Then ang3 = ang3 + 360
         If gfxw < 0 Then           '' gfxw = -r
             If ang3 = 0 Then
                 ang3 = 360
@@ -910,6 +913,10 @@ Public Module mod_public_items
     ''' </summary>
     Public Function get_arc_length(ByVal a1 As Double, ByVal a2 As Double, ByVal r As Double) As Double
         Dim etha, circ, arclen As Double
+        ' The angles come from Atan2, in (-180, 180]; in [0, 360) the clockwise start at 0 is read
+        ' as 360 without adding a turn.
+        If a1 < 0 Then a1 = a1 + 360
+        If a2 < 0 Then a2 = a2 + 360
         If r < 0 Then
             If a1 > a2 Then
                 etha = a2 + (360 - a1)
