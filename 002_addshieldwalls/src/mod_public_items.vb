@@ -211,7 +211,7 @@ Public Module mod_public_items
     ''' <summary>
     ''' Fillets the corner at p between the legs to p1 and p2 with radius r. Returns the start
     ''' tangent point, the center (z = signed radius) and the end tangent point. Returns Nothing
-    ''' when both legs point the same way or the radius does not fit.
+    ''' when both legs point the same way or run straight on, or the radius does not fit.
     ''' </summary>
     Public Function DrawRoundedCorner(ByVal px As Double, py As Double, ByVal p1x As Double, p1y As Double, ByVal p2x As Double, p2y As Double, ByVal r As Double) As Double(,)
         Debug.Print("---------------------------------------   in DrawRoundedCorner  --------------------------")
@@ -259,6 +259,10 @@ Public Module mod_public_items
         End If
         If theta_angle_between_lines > 180 Then
             theta_angle_between_lines = 360 - theta_angle_between_lines
+        End If
+        ' A vertex in a straight run has no corner to round: its arc would start and end at p.
+        If theta_angle_between_lines > 179.999 Then
+            Return Nothing
         End If
         theta = theta_angle_between_lines / 2
         theta = convert_to_radians(theta)

@@ -198,12 +198,12 @@ Public Class JobTests
         End Using
     End Sub
 
-    ''' <summary>The corner of a selected path gets a bend of the bend radius (25 mils).</summary>
+    ''' <summary>The corner of a selected path gets a bend of the bend radius (25 mils); a vertex in a straight run gets none.</summary>
     <Fact>
     Public Sub AddCurvesToPath_RoundsTheCorner()
         Using w As New ModalWatcher, form = ShieldWalls.Start()
             Dim d = StandIn.Design.Current
-            Dim path As New StandIn.Item("userlayergfx") With {.Selected = True, .Points = New List(Of Double()) From {New Double() {40, 5, 0}, New Double() {50, 5, 0}, New Double() {50, 15, 0}}}
+            Dim path As New StandIn.Item("userlayergfx") With {.Selected = True, .Points = New List(Of Double()) From {New Double() {40, 5, 0}, New Double() {45, 5, 0}, New Double() {50, 5, 0}, New Double() {50, 15, 0}}}
             path.Attrs("userlayer") = "RF_WALLS_INTERNAL"
             path.SetAttr("width", 0.5)
             d.Add(path)
@@ -212,9 +212,9 @@ Public Class JobTests
             Dim bent = d.OfKind("userlayergfx").Last()
             Assert.Equal(("RF_WALLS_INTERNAL", 0.5), (bent.Str("userlayer"), bent.Num("width")))
             Dim pts = bent.Points.Select(Function(p) String.Join(",", p.Select(Function(v) v.ToString("0.###")))).ToList()
-            ' From the start to the first tangent point, the arc's centre (radius negative: a left
-            ' turn), the second tangent point, on to the end.
-            Assert.Equal({"40,5,0", "49.365,5,0", "49.365,5.635,-0.635", "50,5.635,0", "50,15,0"}, pts.ToArray())
+            ' From the start past the straight-through vertex to the first tangent point, the arc's
+            ' centre (radius negative: a left turn), the second tangent point, on to the end.
+            Assert.Equal({"40,5,0", "45,5,0", "49.365,5,0", "49.365,5.635,-0.635", "50,5.635,0", "50,15,0"}, pts.ToArray())
         End Using
     End Sub
 
