@@ -20,6 +20,10 @@ Partial Public Class Main_Form
         Dim pl_obj As PlacementObstruct
 
         Dim msk As MASKENGINEAUTOMATIONCONTROLLERLib.Mask
+        Dim one As MASKENGINEAUTOMATIONCONTROLLERLib.Mask
+        Dim cut_msk As MASKENGINEAUTOMATIONCONTROLLERLib.Mask
+        Dim cut As MGCPCB.Geometry
+        Dim cut_pts
         Dim sp As MASKENGINEAUTOMATIONCONTROLLERLib.Shape
         Dim csp As MASKENGINEAUTOMATIONCONTROLLERLib.Shape
 
@@ -49,6 +53,8 @@ Partial Public Class Main_Form
         mskeng.Resolution = EMaskEngineResolutionUnit.emeResolutionUnit1nm
         mskeng.CurrentUnit = doc.CurrentUnit
         msk = mskeng.Masks.Add
+        one = mskeng.Masks.Add
+        cut_msk = mskeng.Masks.Add
 
         ' The net is looked up by the combo text. If nothing matches, the method leaves before any
         ' transaction starts, so the design is unchanged.
@@ -101,7 +107,18 @@ Partial Public Class Main_Form
                             ' Only filled conductive areas go into the mask. An unfilled marked
                             ' area is still deleted below, so it does not come back in the result.
                             If geo.Filled = True Then
-                                msk.Shapes.AddByPointsArray(pt_cnt, pts)
+                                ' The object's own cutouts are taken out of its outline before
+                                ' it joins the others, so they stay open where no other object
+                                ' covers them.
+                                one.Clear()
+                                one.Shapes.AddByPointsArray(pt_cnt, pts)
+                                For Each cut In geo.Cutouts
+                                    cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
+                                    cut_msk.Clear()
+                                    cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
+                                    one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
+                                Next
+                                msk.Shapes.AddByMask(one, True)
                             End If
 
                             con_cp.Delete()
@@ -174,7 +191,15 @@ Partial Public Class Main_Form
                             pts = geo.Points(EPcbUnit.epcbUnitCurrent)
                             pt_cnt = UBound(pts, 2) + 1
                             If geo.Filled = True Then
-                                msk.Shapes.AddByPointsArray(pt_cnt, pts)
+                                one.Clear()
+                                one.Shapes.AddByPointsArray(pt_cnt, pts)
+                                For Each cut In geo.Cutouts
+                                    cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
+                                    cut_msk.Clear()
+                                    cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
+                                    one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
+                                Next
+                                msk.Shapes.AddByMask(one, True)
                             End If
 
                             con_cp.Delete()
@@ -243,7 +268,15 @@ Partial Public Class Main_Form
                             pt_cnt = UBound(pts, 2) + 1
                             ' Fabrication graphics are added without a fill check, so every marked
                             ' outline is merged.
-                            msk.Shapes.AddByPointsArray(pt_cnt, pts)
+                            one.Clear()
+                            one.Shapes.AddByPointsArray(pt_cnt, pts)
+                            For Each cut In geo.Cutouts
+                                cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
+                                cut_msk.Clear()
+                                cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
+                                one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
+                            Next
+                            msk.Shapes.AddByMask(one, True)
 
                             fl_gfx.Delete()
 
@@ -307,7 +340,15 @@ Partial Public Class Main_Form
                             geo = fl_gfx.Geometry
                             pts = geo.Points(EPcbUnit.epcbUnitCurrent)
                             pt_cnt = UBound(pts, 2) + 1
-                            msk.Shapes.AddByPointsArray(pt_cnt, pts)
+                            one.Clear()
+                            one.Shapes.AddByPointsArray(pt_cnt, pts)
+                            For Each cut In geo.Cutouts
+                                cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
+                                cut_msk.Clear()
+                                cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
+                                one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
+                            Next
+                            msk.Shapes.AddByMask(one, True)
 
                             fl_gfx.Delete()
 
@@ -374,7 +415,15 @@ Partial Public Class Main_Form
                             pts = geo.Points(EPcbUnit.epcbUnitCurrent)
                             pt_cnt = UBound(pts, 2) + 1
                             ' Obstructs are added without a fill check.
-                            msk.Shapes.AddByPointsArray(pt_cnt, pts)
+                            one.Clear()
+                            one.Shapes.AddByPointsArray(pt_cnt, pts)
+                            For Each cut In geo.Cutouts
+                                cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
+                                cut_msk.Clear()
+                                cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
+                                one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
+                            Next
+                            msk.Shapes.AddByMask(one, True)
 
                             pl_obj.Delete()
 
@@ -436,7 +485,15 @@ Partial Public Class Main_Form
                             geo = pl_obj.Geometry
                             pts = geo.Points(EPcbUnit.epcbUnitCurrent)
                             pt_cnt = UBound(pts, 2) + 1
-                            msk.Shapes.AddByPointsArray(pt_cnt, pts)
+                            one.Clear()
+                            one.Shapes.AddByPointsArray(pt_cnt, pts)
+                            For Each cut In geo.Cutouts
+                                cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
+                                cut_msk.Clear()
+                                cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
+                                one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
+                            Next
+                            msk.Shapes.AddByMask(one, True)
 
                             pl_obj.Delete()
 

@@ -140,14 +140,17 @@ Public Class JobTests
                 For Each xy In {(30, 5), (33, 5), (36, 5), (36, 8), (36, 11), (33, 11), (30, 11), (30, 8)}
                     PutShield(k, xy.Item1, xy.Item2)
                 Next
+                ' A shield with a cutout of its own (51..52, 6..7).
+                PutShield(k, 50, 5).Cutouts.Add(New List(Of Double()) From {New Double() {51, 6, 0}, New Double() {52, 6, 0}, New Double() {52, 7, 0}, New Double() {51, 7, 0}, New Double() {51, 6, 0}})
             Next
             Run(form, "cmd_combine_shapes_Click", form, EventArgs.Empty)
             For Each k In {"area", "fabgfx", "placeobstruct"}
                 Dim merged = Shields(k).Single(Function(s) Covers(s, 11, 21))
                 Assert.True(Covers(merged, 15, 25), k)
-                ' The ring's hole is cut out of the ring alone.
+                ' The ring's hole is cut out of the ring alone; the cutout stays open.
                 Assert.Empty(merged.Cutouts)
-                Assert.Equal({True, False}, {Shields(k).Any(Function(s) Covers(s, 31, 10)), Shields(k).Any(Function(s) Covers(s, 35, 10))})
+                Dim covered = Function(x As Double, y As Double) Shields(k).Any(Function(s) Covers(s, x, y))
+                Assert.Equal({True, False, True, False}, {covered(31, 10), covered(35, 10), covered(53, 8), covered(51.5, 6.5)})
             Next
             Assert.All(Shields("area"), Sub(a) Assert.Equal("GND", a.Net))
         End Using
