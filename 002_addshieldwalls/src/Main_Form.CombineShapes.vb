@@ -20,10 +20,6 @@ Partial Public Class Main_Form
         Dim pl_obj As PlacementObstruct
 
         Dim msk As MASKENGINEAUTOMATIONCONTROLLERLib.Mask
-        Dim one As MASKENGINEAUTOMATIONCONTROLLERLib.Mask
-        Dim cut_msk As MASKENGINEAUTOMATIONCONTROLLERLib.Mask
-        Dim cut As MGCPCB.Geometry
-        Dim cut_pts
         Dim sp As MASKENGINEAUTOMATIONCONTROLLERLib.Shape
         Dim csp As MASKENGINEAUTOMATIONCONTROLLERLib.Shape
 
@@ -53,8 +49,6 @@ Partial Public Class Main_Form
         mskeng.Resolution = EMaskEngineResolutionUnit.emeResolutionUnit1nm
         mskeng.CurrentUnit = doc.CurrentUnit
         msk = mskeng.Masks.Add
-        one = mskeng.Masks.Add
-        cut_msk = mskeng.Masks.Add
 
         ' The net is looked up by the combo text. If nothing matches, the method leaves before any
         ' transaction starts, so the design is unchanged.
@@ -107,18 +101,7 @@ Partial Public Class Main_Form
                             ' Only filled conductive areas go into the mask. An unfilled marked
                             ' area is still deleted below, so it does not come back in the result.
                             If geo.Filled = True Then
-                                ' The object's own cutouts are taken out of its outline before
-                                ' it joins the others, so they stay open where no other object
-                                ' covers them.
-                                one.Clear()
-                                one.Shapes.AddByPointsArray(pt_cnt, pts)
-                                For Each cut In geo.Cutouts
-                                    cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
-                                    cut_msk.Clear()
-                                    cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
-                                    one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
-                                Next
-                                msk.Shapes.AddByMask(one, True)
+                                add_outline_without_cutouts(msk, geo, pt_cnt, pts)
                             End If
 
                             con_cp.Delete()
@@ -191,15 +174,7 @@ Partial Public Class Main_Form
                             pts = geo.Points(EPcbUnit.epcbUnitCurrent)
                             pt_cnt = UBound(pts, 2) + 1
                             If geo.Filled = True Then
-                                one.Clear()
-                                one.Shapes.AddByPointsArray(pt_cnt, pts)
-                                For Each cut In geo.Cutouts
-                                    cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
-                                    cut_msk.Clear()
-                                    cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
-                                    one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
-                                Next
-                                msk.Shapes.AddByMask(one, True)
+                                add_outline_without_cutouts(msk, geo, pt_cnt, pts)
                             End If
 
                             con_cp.Delete()
@@ -268,15 +243,7 @@ Partial Public Class Main_Form
                             pt_cnt = UBound(pts, 2) + 1
                             ' Fabrication graphics are added without a fill check, so every marked
                             ' outline is merged.
-                            one.Clear()
-                            one.Shapes.AddByPointsArray(pt_cnt, pts)
-                            For Each cut In geo.Cutouts
-                                cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
-                                cut_msk.Clear()
-                                cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
-                                one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
-                            Next
-                            msk.Shapes.AddByMask(one, True)
+                            add_outline_without_cutouts(msk, geo, pt_cnt, pts)
 
                             fl_gfx.Delete()
 
@@ -340,15 +307,7 @@ Partial Public Class Main_Form
                             geo = fl_gfx.Geometry
                             pts = geo.Points(EPcbUnit.epcbUnitCurrent)
                             pt_cnt = UBound(pts, 2) + 1
-                            one.Clear()
-                            one.Shapes.AddByPointsArray(pt_cnt, pts)
-                            For Each cut In geo.Cutouts
-                                cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
-                                cut_msk.Clear()
-                                cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
-                                one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
-                            Next
-                            msk.Shapes.AddByMask(one, True)
+                            add_outline_without_cutouts(msk, geo, pt_cnt, pts)
 
                             fl_gfx.Delete()
 
@@ -415,15 +374,7 @@ Partial Public Class Main_Form
                             pts = geo.Points(EPcbUnit.epcbUnitCurrent)
                             pt_cnt = UBound(pts, 2) + 1
                             ' Obstructs are added without a fill check.
-                            one.Clear()
-                            one.Shapes.AddByPointsArray(pt_cnt, pts)
-                            For Each cut In geo.Cutouts
-                                cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
-                                cut_msk.Clear()
-                                cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
-                                one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
-                            Next
-                            msk.Shapes.AddByMask(one, True)
+                            add_outline_without_cutouts(msk, geo, pt_cnt, pts)
 
                             pl_obj.Delete()
 
@@ -485,15 +436,7 @@ Partial Public Class Main_Form
                             geo = pl_obj.Geometry
                             pts = geo.Points(EPcbUnit.epcbUnitCurrent)
                             pt_cnt = UBound(pts, 2) + 1
-                            one.Clear()
-                            one.Shapes.AddByPointsArray(pt_cnt, pts)
-                            For Each cut In geo.Cutouts
-                                cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
-                                cut_msk.Clear()
-                                cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
-                                one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
-                            Next
-                            msk.Shapes.AddByMask(one, True)
+                            add_outline_without_cutouts(msk, geo, pt_cnt, pts)
 
                             pl_obj.Delete()
 
@@ -545,6 +488,25 @@ Partial Public Class Main_Form
         msk = Nothing
 
 
+    End Sub
+
+    ''' <summary>
+    ''' Adds a shield object's outline (pt_cnt points pts of geo) to msk with the object's own
+    ''' cutouts taken out first, so they stay open where no other object covers them.
+    ''' </summary>
+    Private Sub add_outline_without_cutouts(ByVal msk As MASKENGINEAUTOMATIONCONTROLLERLib.Mask, ByVal geo As MGCPCB.Geometry, ByVal pt_cnt As Integer, ByVal pts As Object)
+        Dim one As MASKENGINEAUTOMATIONCONTROLLERLib.Mask = mskeng.Masks.Add
+        Dim cut_msk As MASKENGINEAUTOMATIONCONTROLLERLib.Mask = mskeng.Masks.Add
+        Dim cut As MGCPCB.Geometry
+        Dim cut_pts As Object
+        one.Shapes.AddByPointsArray(pt_cnt, pts)
+        For Each cut In geo.Cutouts
+            cut_pts = cut.Points(EPcbUnit.epcbUnitCurrent)
+            cut_msk.Clear()
+            cut_msk.Shapes.AddByPointsArray(UBound(cut_pts, 2) + 1, cut_pts)
+            one.BooleanOp(EMaskEngineBooleanOp.emeBooleanOpSubtract, cut_msk)
+        Next
+        msk.Shapes.AddByMask(one, True)
     End Sub
 
 #End Region
